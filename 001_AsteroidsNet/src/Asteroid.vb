@@ -80,6 +80,29 @@ Partial Public Class Asteroid
             Return _GraphicsPath
         End Get
     End Property
+    ''' <summary>
+    ''' A weight of -1 makes a fresh rock of weight 3, placed off the top edge in the middle half of
+    ''' the field, away from the ships' corners. Each weight adds 25 pixels, times SizeMultiplier, so
+    ''' lighter rocks are smaller and faster.
+    ''' </summary>
+    Public Sub New(ByVal StoneWeight As Integer, ByVal GameArea As Size, ByVal DirectionRadians As Decimal, ByVal Image As Image, ByVal SizeMultiplier As Decimal)
+        MyBase.New(New Point(0, 0), New Size(0, 0), GameArea)
+        If StoneWeight = -1 Then StoneWeight = 3
+        _StoneWeight = StoneWeight
+        _Image = Image
+        Dim Diameter As Integer = CInt(StoneWeight * 25 * SizeMultiplier)
+        Me.Size = New Size(Diameter, Diameter)
+        Me.Position = New Point(CInt(GameArea.Width / 4 + Rnd() * GameArea.Width / 2), -Diameter)
+        Me.Color = Color.Gray
+        _NumberOfCorners = 6 + CInt(Rnd() * 4)
+        ReDim _PointVariance(_NumberOfCorners - 1)
+        For Corner As Integer = 0 To _NumberOfCorners - 1
+            _PointVariance(Corner) = CInt((Rnd() - 0.5) * Diameter / 3)
+        Next
+        _RotateVelocity = CDec((Rnd() - 0.5) * 0.02)
+        Me.DirectionRadians = DirectionRadians
+        Me.Velocity = CDec(4 - StoneWeight + Rnd())
+    End Sub
     Public Sub Crash()
         Sound.PlayWaveResource("Asteroid_Crash.WAV")
     End Sub

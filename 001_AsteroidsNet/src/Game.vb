@@ -52,7 +52,7 @@ Public Class Game
     'Add images if it is not to be drawn as circles and triangles
     Private _AsteroidImages As System.Windows.Forms.ImageList
     'Public Properties
-    Public ReadOnly Property IndexOfPlayerShip(ByVal PlayerShip As PlayerShip) As Integer
+    Default Public ReadOnly Property IndexOfPlayerShip(ByVal PlayerShip As PlayerShip) As Integer
         Get
             Return _PlayerShips.IndexOf(PlayerShip)
         End Get

@@ -9,6 +9,17 @@ Public Class Saucer
     Private _ObjectToChase As InvaderMovingObject
     Private _Energi As Integer
 
+    ''' <summary>
+    ''' Starts in the middle of the field, as Reload puts it back, chasing ObjectToChase with up to
+    ''' three shots on screen.
+    ''' </summary>
+    Public Sub New(ByVal Size As Size, ByVal ObjectToChase As InvaderMovingObject, ByVal ShotVelocity As Decimal, ByVal GameArea As Size, _
+                   ByVal iDrawableCollection As TypedCollections.InterfaceCollections.iDrawableCollection, ByVal iMovableCollection As iMovableCollection, ByVal Energi As Integer)
+        MyBase.New(New Point(CInt(GameArea.Width / 2), CInt(GameArea.Height / 2)), Size, Color.Silver, GameArea, _
+                   Color.Red, ShotVelocity, 3, iDrawableCollection, iMovableCollection)
+        _ObjectToChase = ObjectToChase
+        _Energi = Energi
+    End Sub
     Public ReadOnly Property Energi() As Integer
         Get
             Return _Energi

@@ -44,7 +44,7 @@ Public Class Sound
     ''' under "Asteroids_Net." is ignored silently.
     ''' </summary>
     Public Shared Sub PlayWaveResource(ByVal WaveResourceName As String)
-        If Configuration.ConfigurationSettings.AppSettings("PlaySounds") = "1" Then
+        If ConfigurationSettings.AppSettings("PlaySounds") = "1" Then
             Dim streamFromResource As Stream = Assembly.GetExecutingAssembly.GetManifestResourceStream("Asteroids_Net." & WaveResourceName)
             If streamFromResource Is Nothing Then Exit Sub
             Dim SoundAsBytes(CInt(streamFromResource.Length)) As Byte

@@ -2,7 +2,7 @@ Public Class frmGame
     Dim _game As Game
     Dim _Settings As New ucSettings
     Dim _MainMenu As New ucMainMenu
-    Dim _HighScore As New ucHighScore
+    Dim _HighScore As New Invader.TopScore
 
     <STAThread()> Public Shared Sub Main()
         System.Windows.Forms.Application.Run(New frmGame())

@@ -4,16 +4,42 @@ Namespace Invader
 Partial Public Class TopScore
 
     Private Shared MyResult(10, 2) As String
+    Public Event GoToMainMenu()
 
     Public Sub New()
         MyBase.New()
 
         'This call is required by the Windows Form Designer.
         InitializeComponent()
+        ' The table is shown inside the game's window.
+        Me.TopLevel = False
     End Sub
 
     Private Sub MenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem1.Click
         Me.Close()
+    End Sub
+
+    ''' <summary>
+    ''' Closing hides the table and hands back to the game's main menu, so it can be shown again.
+    ''' </summary>
+    Private Sub TopScore_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
+        e.Cancel = True
+        Me.Hide()
+        RaiseEvent GoToMainMenu()
+    End Sub
+
+    ''' <summary>
+    ''' A finished player's score: if it places, it is saved under the player's name.
+    ''' </summary>
+    Public Sub SetScore(ByVal Name As String, ByVal Score As Integer)
+        NewScore.Text = Score
+        NewPos.Text = ""
+        Valida_Score()
+        If NewPos.Text <> "" Then
+            TextBox1.Text = Name
+            Button1_Click(Me, EventArgs.Empty)
+        End If
+        NewScore.Text = ""
     End Sub
 
     Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -125,10 +151,9 @@ Partial Public Class TopScore
 
     Private Shared Function MyPath() As String
         Dim MyStr As String
-        MyStr = System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase
-        ' This keeps everything up to the last "\", so Score.dat sits beside the executable.
-        MyStr = MyStr.Substring(0, MyStr.LastIndexOf("\"))
-        MyPath = MyStr & "\"
+        ' The folder of this assembly, so Score.dat sits beside the executable.
+        MyStr = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location)
+        MyPath = MyStr & System.IO.Path.DirectorySeparatorChar
         Return MyPath
     End Function
 
