@@ -285,7 +285,7 @@ namespace StarterGame2D
 			}
 			else
 			{
-				if(_destructionSound != GameJunkCompnent.GameSounds.NULL)
+				if(_destructionSound != GameJunkCompnent.GameSounds.None)
 				{
 					GameJunkCompnent.PlaySFX(_destructionSound);
 				}

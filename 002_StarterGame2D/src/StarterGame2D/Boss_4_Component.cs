@@ -232,7 +232,7 @@ namespace StarterGame2D
             }
             else
             {
-                if (_destructionSound != GameJunkCompnent.GameSounds.none)
+                if (_destructionSound != GameJunkCompnent.GameSounds.None)
                 {
                     GameJunkCompnent.PlaySFX(_destructionSound);
                 }

@@ -172,7 +172,7 @@ namespace StarterGame2D {
                 // Register with the database to put it in the game world
                 TorqueObjectDatabase.Instance.Register(newProjectile);
                 //play a good firing sound
-                if ( _fireSound != GameJunkCompnent.GameSounds.none ) {
+                if ( _fireSound != GameJunkCompnent.GameSounds.None ) {
                     GameJunkCompnent.PlaySFX(_fireSound);
                 }
 

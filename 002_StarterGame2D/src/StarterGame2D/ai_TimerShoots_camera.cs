@@ -207,7 +207,7 @@ namespace StarterGame2D
                 TorqueObjectDatabase.Instance.Register( fire );
 
                 // play the appropriate sound
-                if (_fireSound != GameJunkCompnent.GameSounds.NULL)
+                if (_fireSound != GameJunkCompnent.GameSounds.None)
                     GameJunkCompnent.PlaySFX(_fireSound);
                 
                 // reset the timer

@@ -119,7 +119,7 @@ namespace StarterGame2D
         int _damageLevel2 = 0;
         int _damageLevel3 = 0;
 
-        private GameJunkCompnent.GameSounds _destructionSound = GameJunkCompnent.GameSounds.sfx_none;
+        private GameJunkCompnent.GameSounds _destructionSound = GameJunkCompnent.GameSounds.None;
 
         public GameJunkCompnent.GameSounds DestructionSound
         {
@@ -191,7 +191,7 @@ namespace StarterGame2D
                             _localDE.Mount(_sceneObject.MountedTo, _sceneObject.MountedName, true);
                         }    
                     }
-                    if (DestructionSound != GameJunkCompnent.GameSounds.sfx_none)
+                    if (DestructionSound != GameJunkCompnent.GameSounds.None)
                     {
                         GameJunkCompnent.PlaySFX(DestructionSound);
                     }
