@@ -49,13 +49,15 @@ Public Class frmGame
         AddHandler _HighScore.GoToMainMenu, AddressOf Me.Mainmenu
     End Sub
     Private Sub GameClose()
+        ' Closing asks first; the game and the panels are let go only once the form has closed.
+        Me.Close()
+        If Not Me.IsDisposed Then Exit Sub
         If Not _game Is Nothing Then
             _game.Dispose()
         End If
         _Settings.Dispose()
         _HighScore.Dispose()
         _MainMenu.Dispose()
-        Me.Close()
     End Sub
     Private Sub GameResume()
         _MainMenu.Hide()

@@ -11,8 +11,10 @@ Partial Public Class TopScore
 
         'This call is required by the Windows Form Designer.
         InitializeComponent()
-        ' The table is shown inside the game's window.
+        ' The table is shown inside the game's window, where a menu bar is not shown and would
+        ' block the caption's close button, which then stands for Back.
         Me.TopLevel = False
+        Me.Menu = Nothing
     End Sub
 
     Private Sub MenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem1.Click
