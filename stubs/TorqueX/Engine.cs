@@ -157,7 +157,6 @@ namespace GarageGames.Torque.XNA
                 if (wait > TimeSpan.Zero)
                     Thread.Sleep(wait);
             }
-            Terminal.Dispose();
             Terminal = null;
         }
     }

@@ -259,7 +259,7 @@ namespace GarageGames.Torque.Sim
     /// other key presses itself on the keyboard. A terminal reports no release, so each press is
     /// released HoldFrames frames after the last repeat of its key.
     /// </summary>
-    public class TerminalInput : IDisposable
+    public class TerminalInput
     {
         public const int HoldFrames = 6;
 
@@ -375,10 +375,6 @@ namespace GarageGames.Torque.Sim
                 _input.Keyboard.Press((Keys)(int)key);
             else
                 _input.Keyboard.Release((Keys)(int)key);
-        }
-
-        public void Dispose()
-        {
         }
     }
 }
