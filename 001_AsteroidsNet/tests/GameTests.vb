@@ -1,0 +1,140 @@
+Imports System.Runtime.InteropServices
+
+''' <summary>
+''' A game as frmGame runs it: Tick reads the keys, moves, collides, draws and drops shots.
+''' </summary>
+Public Class GameTests
+    <DllImport("winmm.dll")>
+    Private Shared Function PlayedSounds() As Integer
+    End Function
+
+    <Fact>
+    Public Sub ShipsStartAtTheirCornersInTheirOwnSlots()
+        Dim Game As Game = NewGame(4, 1)
+        Dim Fleet = Ships(Game)
+        Assert.Equal(New Point(20, 20), Fleet(0).Position)
+        Assert.Equal(New Point(Area.Width - 50, 20), Fleet(1).Position)
+        Assert.Equal(New Point(20, Area.Height - 50), Fleet(2).Position)
+        Assert.Equal(New Point(Area.Width - 50, Area.Height - 50), Fleet(3).Position)
+        For Slot As Integer = 0 To 3
+            Assert.Equal(Slot, Game(Fleet(Slot)))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub HeldKeysTurnMoveAndFireWithinTheShotLimits()
+        Dim Game As Game = NewGame(1, 1)
+        Dim Ship As PlayerShip = Ships(Game)(0)
+        OnlyRock(Game, 3, New Point(600, 400))
+        Game.SetPlayerKey(1, Game.Key.Fire) = Keys.A
+        Holding("Left", Sub() Tick(Game))
+        Assert.Equal(0.1047197551196598333333333333D, Ship.DirectionRadians)
+        Holding("Up", Sub() Tick(Game, 3))
+        Assert.NotEqual(New Point(20, 20), Ship.Position)
+        ' ShotDelay 11: the first shot needs twelve moves, the next another eleven.
+        Tick(Game, 8)
+        Holding("a", Sub() Tick(Game))
+        Assert.Equal(1, Ship.Shots.Count)
+        Holding("a", Sub() Tick(Game, 10))
+        Assert.Equal(1, Ship.Shots.Count)
+        Holding("a", Sub() Tick(Game))
+        Assert.Equal(2, Ship.Shots.Count)
+        ' NrOfShotsOnScreen 5
+        Ship.Shots.Clear()
+        For Shot As Integer = 1 To 6
+            Ship.TicksSinceLastShot = 20
+            Ship.Fire()
+        Next
+        Assert.Equal(5, Ship.Shots.Count)
+    End Sub
+
+    <Fact>
+    Public Sub ShotsLeavingTheFieldAreDropped()
+        Dim Game As Game = NewGame(1, 1)
+        Dim Ship As PlayerShip = Ships(Game)(0)
+        OnlyRock(Game, 3, New Point(600, 100))
+        Ship.Position = New Point(400, 400)
+        Ship.TicksSinceLastShot = 20
+        Ship.Fire()
+        Tick(Game)
+        Assert.Equal(1, Ship.Shots.Count)
+        Tick(Game, 10)
+        Assert.Equal(0, Ship.Shots.Count)
+    End Sub
+
+    <Fact>
+    Public Sub AShotRockSplitsScoresAndSounds()
+        Dim Game As Game = NewGame(1, 1)
+        Dim Ship As PlayerShip = Ships(Game)(0)
+        Dim Changed As PlayerShip = Nothing
+        AddHandler Game.ScoreChange, Sub(Who As PlayerShip) Changed = Who
+        Dim Rock As Asteroid = OnlyRock(Game, 3, New Point(400, 300))
+        Dim Sounds As Integer = PlayedSounds()
+        ShootAt(Ship, Rock)
+        Tick(Game)
+        Assert.Equal(2, Rocks(Game).Count)
+        Assert.All(Rocks(Game).Cast(Of Asteroid)(), Sub(Piece) Assert.Equal(2, Piece.StoneWeight))
+        Assert.Equal(0, Ship.Shots.Count)
+        Assert.Equal(100, Ship.Score)
+        Assert.Same(Ship, Changed)
+        Assert.True(PlayedSounds() > Sounds)
+    End Sub
+
+    <Fact>
+    Public Sub TheLightestRockVanishesAndAClearedFieldStartsTheNextLevel()
+        Dim Game As Game = NewGame(1, 2)
+        Dim Ship As PlayerShip = Ships(Game)(0)
+        Dim Rock As Asteroid = OnlyRock(Game, 1, New Point(400, 300))
+        ShootAt(Ship, Rock)
+        Tick(Game)
+        Assert.DoesNotContain(Rock, Rocks(Game).Cast(Of Asteroid)())
+        Assert.Equal(3, Field(Of Integer)(Game, "_GameLevel"))
+        Assert.Equal(3, Rocks(Game).Count)
+        Assert.All(Rocks(Game).Cast(Of Asteroid)(), Sub(Piece) Assert.Equal(3, Piece.StoneWeight))
+    End Sub
+
+    <Fact>
+    Public Sub ASaucerHitScoresShrinksSlowsAndGoesAtNoEnergy()
+        Dim Game As Game = NewGame(1, 1)
+        Dim Ship As PlayerShip = Ships(Game)(0)
+        OnlyRock(Game, 3, New Point(700, 500))
+        Dim Saucers = Field(Of TypedCollections.ObjectCollections.SaucerCollection)(Game, "_Saucers")
+        Dim Saucer As New Saucer(New Size(80, 20), Ship, 4, Area, Field(Of TypedCollections.InterfaceCollections.iDrawableCollection)(Game, "_Drawables"), Field(Of iMovableCollection)(Game, "_Movables"), 3)
+        Saucer.MaxVelocity = 4
+        Saucers.Add(Saucer)
+        Assert.Equal(New Point(400, 300), Saucer.Position)
+        ShootAt(Ship, Saucer)
+        Tick(Game)
+        Assert.Equal(500, Ship.Score)
+        Assert.Equal(2, Saucer.Energi)
+        Assert.Equal(New Size(70, 18), SizeOf(Saucer))
+        Assert.Equal(2.5D, Saucer.MaxVelocity)
+        ShootAt(Ship, Saucer)
+        Tick(Game)
+        ShootAt(Ship, Saucer)
+        Tick(Game)
+        Assert.Equal(0, Saucer.Energi)
+        Assert.False(Saucers.Contains(Saucer))
+    End Sub
+
+    <Fact>
+    Public Sub ACrashCostsALifeAndTheLastEndsTheGame()
+        Dim Game As Game = NewGame(2, 1)
+        Dim Ship As PlayerShip = Ships(Game)(1)
+        Dim Over As TypedCollections.ObjectCollections.PlayerShipCollection = Nothing
+        AddHandler Game.GameOver, Sub(Dead) Over = Dead
+        Ship.Position = OnlyRock(Game, 3, New Point(400, 300)).Position
+        Tick(Game)
+        Assert.Equal(2, Ship.Lives)
+        Assert.Equal(New Point(Area.Width - 50, 20), Ship.Position)
+        For Each Player As PlayerShip In Ships(Game).Cast(Of PlayerShip)().ToArray()
+            While Player.Lives > 0
+                Player.Position = OnlyRock(Game, 3, New Point(400, 300)).Position
+                Tick(Game)
+            End While
+        Next
+        Assert.Equal(0, Ships(Game).Count)
+        Assert.Equal(2, Over.Count)
+        Assert.Contains(Ship, Over.Cast(Of PlayerShip)())
+    End Sub
+End Class
