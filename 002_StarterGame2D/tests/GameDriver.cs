@@ -4,6 +4,7 @@ using System.IO;
 using GarageGames.Torque.GameUtil;
 using GarageGames.Torque.GUI;
 using GarageGames.Torque.Sim;
+using GarageGames.Torque.Util;
 using GarageGames.Torque.XNA;
 using Microsoft.Xna.Framework.GamerServices;
 using Microsoft.Xna.Framework.Storage;
@@ -19,14 +20,19 @@ namespace StarterGame2D.Tests
     {
         public readonly List<string> Shown = new List<string>();
 
-        public GameDriver(bool trial = true)
+        /// <summary>A fresh program; storage is a new folder unless an earlier run's is handed in.</summary>
+        public GameDriver(bool trial = true, string storage = null)
         {
             Guide.SimulateTrialMode = trial;
-            StorageDevice.RootFolder = Path.Combine(Path.GetTempPath(), "StarterGame2D.Tests", Guid.NewGuid().ToString("N"));
+            Storage = StorageDevice.RootFolder = storage ?? Path.Combine(Path.GetTempPath(), "StarterGame2D.Tests", Guid.NewGuid().ToString("N"));
+            Game.HighScores = null;
             TorqueGame.ManualStepping = true;
+            TorqueUtil.Random = new Random(7);
             Game.Main();
             GUICanvas.Instance.Renderer.Output = new LineWriter(Shown);
         }
+
+        public string Storage { get; }
 
         public TorqueEngineComponent Engine
         {
@@ -50,6 +56,34 @@ namespace StarterGame2D.Tests
             InputManager.Instance.GamePad(0).Press(control);
             Engine.Step();
             InputManager.Instance.GamePad(0).Release(control);
+            Engine.Step();
+        }
+
+        public void Hold(XGamePadDevice.GamePadObjects control, double seconds)
+        {
+            InputManager.Instance.GamePad(0).Press(control);
+            Seconds(seconds);
+            InputManager.Instance.GamePad(0).Release(control);
+        }
+
+        /// <summary>A new game at that difficulty, then the level loaded as the load screens load it, under the play screen.</summary>
+        public GameDriver Level(string path, Action build, int difficulty = 1)
+        {
+            Game.Instance.newGame();
+            Game.Instance.Difficulty = difficulty;
+            Game.Instance.Lives = 2;
+            Game.Instance.SceneLoader.Builders[path] = build;
+            Game.Instance.SceneLoader.Load(path);
+            GUICanvas.Instance.SetContentControl(new GuiPlay());
+            return this;
+        }
+
+        /// <summary>A press and release of a keyboard key, a frame each.</summary>
+        public void Tap(Microsoft.Xna.Framework.Input.Keys key)
+        {
+            InputManager.Instance.Keyboard.Press(key);
+            Engine.Step();
+            InputManager.Instance.Keyboard.Release(key);
             Engine.Step();
         }
 

@@ -34,15 +34,20 @@ namespace GarageGames.Torque.Core
 
         public bool IsRegistered { get; internal set; }
 
+        /// <summary>The scene it came with or was registered in, if any.</summary>
+        internal TorqueSceneData Scene { get; set; }
+
         public TorqueComponentCollection Components
         {
             get { return _components; }
         }
 
-        /// <summary>An unregistered copy; each component is a new one of its type filled by its CopyTo.</summary>
+        /// <summary>An unregistered, unnamed copy; each component is a new one of its type filled by its CopyTo.</summary>
         public virtual TorqueObject Clone()
         {
             TorqueObject copy = (TorqueObject)MemberwiseClone();
+            copy._name = null;
+            copy.Scene = null;
             copy.IsRegistered = false;
             copy.MarkForDelete = false;
             copy._components = new TorqueComponentCollection();
@@ -139,6 +144,9 @@ namespace GarageGames.Torque.Core
 
     public class TorqueObjectType
     {
+        /// <summary>The type of an object given none: no bits.</summary>
+        internal static readonly TorqueObjectType None = new TorqueObjectType("", 0);
+
         internal TorqueObjectType(string name, ulong bits)
         {
             Name = name;
@@ -157,10 +165,47 @@ namespace GarageGames.Torque.Core
 
         public static TorqueObjectDatabase Instance { get; internal set; }
 
+        /// <summary>The scene being loaded or played: what is named or registered now belongs to it.</summary>
+        internal TorqueSceneData CurrentScene { get; set; }
+
         internal void SetName(TorqueObject obj)
         {
-            if (!string.IsNullOrEmpty(obj.Name))
-                _named[obj.Name] = obj;
+            if (string.IsNullOrEmpty(obj.Name))
+                return;
+            _named[obj.Name] = obj;
+            JoinScene(obj);
+        }
+
+        void JoinScene(TorqueObject obj)
+        {
+            if (obj.Scene == null && CurrentScene != null)
+            {
+                obj.Scene = CurrentScene;
+                CurrentScene.Objects.Add(obj);
+            }
+        }
+
+        /// <summary>Unregisters the scene's objects and forgets its names.</summary>
+        internal void Unload(TorqueSceneData scene)
+        {
+            foreach (TorqueObject obj in scene.Objects)
+            {
+                obj.MarkForDelete = true;
+                if (obj.Name != null && _named.TryGetValue(obj.Name, out TorqueObject named) && named == obj)
+                    _named.Remove(obj.Name);
+            }
+            DeleteMarkedObjects();
+            foreach (TorqueObject obj in scene.Objects)
+                obj.Scene = null;
+            scene.Objects.Clear();
+        }
+
+        /// <summary>Unregisters every object: the engine that held them is shut down.</summary>
+        internal void UnregisterAll()
+        {
+            foreach (TorqueObject obj in _registered.ToArray())
+                obj.MarkForDelete = true;
+            DeleteMarkedObjects();
         }
 
         /// <summary>Registers the object and its components; false if it was registered already or a component refused.</summary>
@@ -171,6 +216,7 @@ namespace GarageGames.Torque.Core
             obj.IsRegistered = true;
             _registered.Add(obj);
             SetName(obj);
+            JoinScene(obj);
             bool ok = true;
             foreach (TorqueComponent component in obj.Components)
                 ok &= component.Register(obj);
@@ -187,6 +233,11 @@ namespace GarageGames.Torque.Core
             obj._OnUnregistered();
             obj.IsRegistered = false;
             _registered.Remove(obj);
+            if (obj.Name != null && _named.TryGetValue(obj.Name, out TorqueObject named) && named == obj)
+                _named.Remove(obj.Name);
+            if (obj.Scene != null)
+                obj.Scene.Objects.Remove(obj);
+            obj.Scene = null;
             if (ProcessList.Instance != null)
                 ProcessList.Instance.RemoveObject(obj);
         }
@@ -234,11 +285,15 @@ namespace GarageGames.Torque.Core
             return type;
         }
 
-        /// <summary>Unregisters every registered object marked for delete; the engine calls it each frame.</summary>
+        /// <summary>
+        /// Unregisters every registered object marked for delete, and those their unregistering
+        /// marks in turn; the engine calls it each frame.
+        /// </summary>
         public void DeleteMarkedObjects()
         {
-            foreach (TorqueObject obj in _registered.ToArray())
-                if (obj.MarkForDelete)
+            List<TorqueObject> marked;
+            while ((marked = _registered.FindAll(o => o.MarkForDelete)).Count > 0)
+                foreach (TorqueObject obj in marked)
                     Unregister(obj);
         }
     }
@@ -264,5 +319,8 @@ namespace GarageGames.Torque.Core
         }
 
         public string Path { get; }
+
+        /// <summary>The objects named or registered while it was the current scene.</summary>
+        internal HashSet<TorqueObject> Objects { get; } = new HashSet<TorqueObject>();
     }
 }

@@ -9,6 +9,7 @@ using System.Threading;
 using GarageGames.Torque.Core;
 using GarageGames.Torque.GUI;
 using GarageGames.Torque.Sim;
+using GarageGames.Torque.T2D;
 using GarageGames.Torque.XNA;
 using Microsoft.Xna.Framework;
 using Microsoft.Xna.Framework.Audio;
@@ -48,7 +49,11 @@ namespace GarageGames.Torque.GameUtil
         }
     }
 
-    /// <summary>Scenes (.txscene) are not written: a load is only recorded, so that the last can be unloaded.</summary>
+    /// <summary>
+    /// Scenes (.txscene) are not written: a load runs the builder given for that path, if any,
+    /// which names templates and registers objects as the scene file would. What is named or
+    /// registered from then on belongs to the scene, and unloading it unregisters all of that.
+    /// </summary>
     public class SceneLoader
     {
         readonly List<TorqueSceneData> _loaded = new List<TorqueSceneData>();
@@ -58,17 +63,28 @@ namespace GarageGames.Torque.GameUtil
             get { return _loaded; }
         }
 
+        /// <summary>What each scene path holds, built in code.</summary>
+        public Dictionary<string, Action> Builders { get; } = new Dictionary<string, Action>();
+
         public TorqueSceneData Load(string path)
         {
             TorqueSceneData scene = new TorqueSceneData(path);
             _loaded.Add(scene);
+            TorqueObjectDatabase.Instance.CurrentScene = scene;
+            Action build;
+            if (Builders.TryGetValue(path, out build))
+                build();
             return scene;
         }
 
         public void UnloadLastScene()
         {
-            if (_loaded.Count > 0)
-                _loaded.RemoveAt(_loaded.Count - 1);
+            if (_loaded.Count == 0)
+                return;
+            TorqueSceneData scene = _loaded[_loaded.Count - 1];
+            _loaded.RemoveAt(_loaded.Count - 1);
+            TorqueObjectDatabase.Instance.Unload(scene);
+            TorqueObjectDatabase.Instance.CurrentScene = _loaded.Count > 0 ? _loaded[_loaded.Count - 1] : null;
         }
     }
 }
@@ -85,9 +101,11 @@ namespace GarageGames.Torque.XNA
 
         AudioEngine _sfxDevice;
 
-        /// <summary>A new engine makes fresh engine singletons: database, process list, input, players, canvas.</summary>
+        /// <summary>A new engine shuts the last one's objects down and makes fresh engine singletons: database, process list, input, players, canvas.</summary>
         public TorqueEngineComponent()
         {
+            if (TorqueObjectDatabase.Instance != null)
+                TorqueObjectDatabase.Instance.UnregisterAll();
             Instance = this;
             TorqueObjectDatabase.Instance = new TorqueObjectDatabase();
             ProcessList.Instance = new ProcessList();
@@ -123,8 +141,8 @@ namespace GarageGames.Torque.XNA
         }
 
         /// <summary>
-        /// One frame: the terminal's keys (when running), the process list and the schedule on
-        /// scaled game time, deletion of marked objects, then OnRender on what the canvas shows.
+        /// One frame: the terminal's keys (when running), the process list, the scene (physics,
+        /// mounts, limits, triggers, collisions) and the schedule on scaled game time, deletion of marked objects, then OnRender on what the canvas shows.
         /// </summary>
         public void Step()
         {
@@ -136,6 +154,7 @@ namespace GarageGames.Torque.XNA
             if (dt > 0)
             {
                 ProcessList.Instance.Tick(dt);
+                T2DSceneGraph.Tick(dt);
                 GameTimeSchedule.Advance(dt * 1000.0);
             }
             TorqueObjectDatabase.Instance.DeleteMarkedObjects();

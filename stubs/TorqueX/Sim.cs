@@ -125,6 +125,23 @@ namespace GarageGames.Torque.Sim
                 }
             }
         }
+
+        /// <summary>
+        /// The maps bind the sticks' Y axes to the move; X comes from the same pad's sticks, left
+        /// -1 and right +1, while the player's map is the live one.
+        /// </summary>
+        internal void ReadStickX(XGamePadDevice pad)
+        {
+            if (InputMap == null || InputManager.Instance.ActiveMap != InputMap)
+                return;
+            Move.Sticks[0].X = Axis(pad, XGamePadDevice.GamePadObjects.LeftThumbLeft, XGamePadDevice.GamePadObjects.LeftThumbRight);
+            Move.Sticks[1].X = Axis(pad, XGamePadDevice.GamePadObjects.RightThumbLeft, XGamePadDevice.GamePadObjects.RightThumbRight);
+        }
+
+        static float Axis(XGamePadDevice pad, XGamePadDevice.GamePadObjects negative, XGamePadDevice.GamePadObjects positive)
+        {
+            return (pad.IsButtonDown(positive) ? 1f : 0f) - (pad.IsButtonDown(negative) ? 1f : 0f);
+        }
     }
 
     public class PlayerManager
@@ -138,11 +155,15 @@ namespace GarageGames.Torque.Sim
             return _players[index];
         }
 
+        /// <summary>The move of the player controlling obj, or null.</summary>
         internal Move MoveOf(TorqueObject obj)
         {
-            foreach (Player player in _players)
-                if (player.ControlObject == obj)
-                    return player.Move;
+            for (int i = 0; i < _players.Length; i++)
+                if (_players[i].ControlObject == obj)
+                {
+                    _players[i].ReadStickX(InputManager.Instance.GamePad(i));
+                    return _players[i].Move;
+                }
             return null;
         }
     }

@@ -26,7 +26,10 @@ namespace GarageGames.Torque.T2D
         public bool Visible { get; set; } = true;
         public int Layer { get; set; }
         public bool CollisionsEnabled { get; set; } = true;
-        public TorqueObjectType ObjectType { get; set; }
+        public TorqueObjectType ObjectType { get; set; } = TorqueObjectType.None;
+
+        /// <summary>Named points that objects mount at: offsets from the centre at rotation 0, turning with the object.</summary>
+        public Dictionary<string, Vector2> LinkPoints { get; private set; } = new Dictionary<string, Vector2>();
 
         public T2DPhysicsComponent Physics
         {
@@ -59,7 +62,11 @@ namespace GarageGames.Torque.T2D
             get { return MountedTo != null; }
         }
 
-        /// <summary>Mounts this object on parent at the link point of that name ("" or null: its centre).</summary>
+        /// <summary>
+        /// Mounts this object on parent at the link point of that name ("", null or a name the
+        /// parent lacks: its centre). From then on it rides on the parent; one owned by the
+        /// parent is cloned, registered and deleted with it.
+        /// </summary>
         public bool Mount(T2DSceneObject parent, string linkPoint, bool ownedByParent)
         {
             Dismount();
@@ -67,6 +74,7 @@ namespace GarageGames.Torque.T2D
             MountedName = linkPoint;
             OwnedByMount = ownedByParent;
             parent._mounted.Add(this);
+            UpdateMount();
             return true;
         }
 
@@ -92,17 +100,76 @@ namespace GarageGames.Torque.T2D
                     result.Add(mounted);
         }
 
+        /// <summary>Puts a mounted object at its link point, turned and shown as the parent is where it follows it.</summary>
+        internal void UpdateMount()
+        {
+            if (MountedTo == null)
+                return;
+            Vector2 offset;
+            if (MountedName == null || !MountedTo.LinkPoints.TryGetValue(MountedName, out offset))
+                offset = Vector2.Zero;
+            float r = MathHelper.ToRadians(MountedTo.Rotation);
+            float cos = (float)Math.Cos(r), sin = (float)Math.Sin(r);
+            Position = MountedTo.Position + new Vector2(offset.X * cos - offset.Y * sin, offset.X * sin + offset.Y * cos);
+            if (TrackMountRotation)
+                Rotation = MountedTo.Rotation;
+            if (InheritMountVisibility)
+                Visible = MountedTo.Visible;
+        }
+
+        /// <summary>The copy gets its own copies of the objects this one owns through mounts.</summary>
         protected override void _OnCloned()
         {
+            List<T2DSceneObject> owned = _mounted.FindAll(m => m.OwnedByMount);
             _mounted = new List<T2DSceneObject>();
             MountedTo = null;
             MountedName = null;
+            foreach (T2DSceneObject child in owned)
+            {
+                T2DSceneObject copy = (T2DSceneObject)child.Clone();
+                copy.Mount(this, child.MountedName, true);
+            }
+        }
+
+        internal override void _OnRegistered()
+        {
+            foreach (T2DSceneObject child in _mounted.ToArray())
+                if (child.OwnedByMount && !child.IsRegistered)
+                    TorqueObjectDatabase.Instance.Register(child);
+        }
+
+        /// <summary>Its owned mounts go with it; the others are let go.</summary>
+        internal override void _OnUnregistered()
+        {
+            foreach (T2DSceneObject child in _mounted.ToArray())
+            {
+                if (child.OwnedByMount)
+                    child.MarkForDelete = true;
+                else
+                    child.Dismount();
+            }
+            Dismount();
+        }
+
+        internal bool Overlaps(T2DSceneObject other, out Vector2 contact)
+        {
+            Vector2 min = Vector2.Max(Position - Size / 2, other.Position - other.Size / 2);
+            Vector2 max = Vector2.Min(Position + Size / 2, other.Position + other.Size / 2);
+            contact = (min + max) / 2;
+            return min.X <= max.X && min.Y <= max.Y;
         }
     }
 
     public class T2DSceneCamera : T2DSceneObject
     {
-        public Vector2 CenterPosition { get; set; }
+        /// <summary>The point the camera looks at: its position.</summary>
+        public Vector2 CenterPosition
+        {
+            get { return Position; }
+            set { Position = value; }
+        }
+
+        /// <summary>The width and height of the world it shows.</summary>
         public Vector2 Extent { get; set; } = new Vector2(1280, 720);
         public float FarDistance { get; set; }
 
@@ -138,6 +205,7 @@ namespace GarageGames.Torque.T2D
 
     public class T2DPhysicsComponent : TorqueComponent
     {
+        /// <summary>World units per second; the scene moves the object by it each tick.</summary>
         public Vector2 Velocity { get; set; }
 
         public float VelocityX
@@ -152,7 +220,7 @@ namespace GarageGames.Torque.T2D
             set { Velocity = new Vector2(Velocity.X, value); }
         }
 
-        /// <summary>Degrees per second.</summary>
+        /// <summary>Degrees per second, clockwise.</summary>
         public float AngularVelocity { get; set; }
 
         /// <summary>Collision response that deletes the object it belongs to.</summary>
@@ -160,25 +228,177 @@ namespace GarageGames.Torque.T2D
         {
             ourObject.MarkForDelete = true;
         }
+
+        public override void CopyTo(TorqueComponent obj)
+        {
+            base.CopyTo(obj);
+            T2DPhysicsComponent copy = (T2DPhysicsComponent)obj;
+            copy.Velocity = Velocity;
+            copy.AngularVelocity = AngularVelocity;
+        }
     }
 
+    /// <summary>
+    /// Each tick its object overlaps another with a collision component (of the CollidesWith
+    /// type, when set), OnCollision runs, then the response it leaves in resolve.
+    /// </summary>
     public class T2DCollisionComponent : TorqueComponent
     {
         public T2DOnCollisionDelegate OnCollision { get; set; }
         public T2DResolveCollisionDelegate ResolveCollision { get; set; }
+
+        /// <summary>The type of objects it reacts to; null: every type.</summary>
+        public TorqueObjectType CollidesWith { get; set; }
+
+        public override void CopyTo(TorqueComponent obj)
+        {
+            base.CopyTo(obj);
+            T2DCollisionComponent copy = (T2DCollisionComponent)obj;
+            copy.OnCollision = OnCollision;
+            copy.ResolveCollision = ResolveCollision;
+            copy.CollidesWith = CollidesWith;
+        }
     }
 
+    public enum T2DWorldLimitMode
+    {
+        /// <summary>Only OnWorldLimit runs.</summary>
+        Null,
+        /// <summary>The object is held at the limit.</summary>
+        Clamp,
+        /// <summary>The object is deleted.</summary>
+        Kill,
+    }
+
+    /// <summary>When its object's bounds pass a limit, OnWorldLimit runs, then LimitMode acts.</summary>
     public class T2DWorldLimitComponent : TorqueComponent
     {
         public Vector2 MoveLimitMin { get; set; }
         public Vector2 MoveLimitMax { get; set; }
+        public T2DWorldLimitMode LimitMode { get; set; }
+        public T2DOnCollisionDelegate OnWorldLimit { get; set; }
+
+        public override void CopyTo(TorqueComponent obj)
+        {
+            base.CopyTo(obj);
+            T2DWorldLimitComponent copy = (T2DWorldLimitComponent)obj;
+            copy.MoveLimitMin = MoveLimitMin;
+            copy.MoveLimitMax = MoveLimitMax;
+            copy.LimitMode = LimitMode;
+            copy.OnWorldLimit = OnWorldLimit;
+        }
+
+        internal void Check(T2DSceneObject obj)
+        {
+            Vector2 half = obj.Size / 2;
+            Vector2 min = MoveLimitMin + half, max = MoveLimitMax - half;
+            if (obj.Position.X >= min.X && obj.Position.Y >= min.Y && obj.Position.X <= max.X && obj.Position.Y <= max.Y)
+                return;
+            if (OnWorldLimit != null)
+            {
+                T2DResolveCollisionDelegate resolve = null;
+                T2DCollisionMaterial material = null;
+                OnWorldLimit(obj, null, new T2DCollisionInfo { Position = obj.Position }, ref resolve, ref material);
+            }
+            if (LimitMode == T2DWorldLimitMode.Kill)
+                obj.MarkForDelete = true;
+            else if (LimitMode == T2DWorldLimitMode.Clamp)
+                obj.Position = Vector2.Clamp(obj.Position, min, Vector2.Max(min, max));
+        }
     }
 
-    /// <summary>A trigger area: _onEnter runs when an object enters it.</summary>
+    /// <summary>A trigger area: _onEnter runs when an object comes to overlap its object; by default it calls OnEnter.</summary>
     public class DirectionalTriggerComponent : TorqueComponent
     {
+        readonly HashSet<T2DSceneObject> _inside = new HashSet<T2DSceneObject>();
+
+        public T2DTriggerComponentOnEnterDelegate OnEnter { get; set; }
+
         protected virtual void _onEnter(T2DSceneObject ourObject, T2DSceneObject theirObject, T2DCollisionInfo info)
         {
+            if (OnEnter != null)
+                OnEnter(ourObject, theirObject);
+        }
+
+        public override void CopyTo(TorqueComponent obj)
+        {
+            base.CopyTo(obj);
+            ((DirectionalTriggerComponent)obj).OnEnter = OnEnter;
+        }
+
+        internal void Check(T2DSceneObject ourObject, List<T2DSceneObject> objects)
+        {
+            foreach (T2DSceneObject their in objects)
+            {
+                Vector2 contact;
+                if (their == ourObject || !their.Overlaps(ourObject, out contact))
+                    _inside.Remove(their);
+                else if (_inside.Add(their))
+                    _onEnter(ourObject, their, new T2DCollisionInfo { Position = contact });
+            }
+        }
+    }
+
+    /// <summary>
+    /// The scene's step, after the process list's tick: physics moves free objects, mounted ones
+    /// follow their link points, world limits, triggers and collisions act.
+    /// </summary>
+    public static class T2DSceneGraph
+    {
+        public static void Tick(float dt)
+        {
+            List<T2DSceneObject> objects = TorqueObjectDatabase.Instance.FindRegisteredObjects<T2DSceneObject>();
+            foreach (T2DSceneObject obj in objects)
+            {
+                T2DPhysicsComponent physics = obj.Physics;
+                if (physics != null && !obj.IsMounted)
+                {
+                    obj.Position += physics.Velocity * dt;
+                    obj.Rotation += physics.AngularVelocity * dt;
+                }
+            }
+            foreach (T2DSceneObject obj in objects)
+                UpdateMounts(obj);
+            foreach (T2DSceneObject obj in objects)
+            {
+                T2DWorldLimitComponent limit = obj.WorldLimit;
+                if (limit != null && !obj.IsMounted)
+                    limit.Check(obj);
+            }
+            objects.RemoveAll(o => o.MarkForDelete);
+            foreach (T2DSceneObject obj in objects)
+            {
+                DirectionalTriggerComponent trigger = obj.Components.FindComponent<DirectionalTriggerComponent>();
+                if (trigger != null)
+                    trigger.Check(obj, objects);
+            }
+            List<T2DSceneObject> colliders = objects.FindAll(o => o.Collision != null && o.CollisionsEnabled);
+            foreach (T2DSceneObject ours in colliders)
+                foreach (T2DSceneObject theirs in colliders)
+                    Collide(ours, theirs);
+        }
+
+        static void UpdateMounts(T2DSceneObject obj)
+        {
+            if (obj.IsMounted && obj.MountedTo.IsMounted)
+                UpdateMounts(obj.MountedTo);
+            obj.UpdateMount();
+        }
+
+        static void Collide(T2DSceneObject ours, T2DSceneObject theirs)
+        {
+            T2DCollisionComponent collision = ours.Collision;
+            Vector2 contact;
+            if (ours == theirs || ours.MarkForDelete || theirs.MarkForDelete || ours.MountedTo == theirs || theirs.MountedTo == ours
+                || (collision.CollidesWith != null && !theirs.TestObjectType(collision.CollidesWith)) || !ours.Overlaps(theirs, out contact))
+                return;
+            T2DCollisionInfo info = new T2DCollisionInfo { Position = contact };
+            T2DResolveCollisionDelegate resolve = collision.ResolveCollision;
+            T2DCollisionMaterial material = null;
+            if (collision.OnCollision != null)
+                collision.OnCollision(ours, theirs, info, ref resolve, ref material);
+            if (resolve != null)
+                resolve(ours, theirs, info);
         }
     }
 

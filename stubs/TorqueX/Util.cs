@@ -7,7 +7,8 @@ namespace GarageGames.Torque.Util
 {
     public static class TorqueUtil
     {
-        static readonly Random Random = new Random();
+        /// <summary>The source of every number; a test may put its own in.</summary>
+        public static Random Random { get; set; } = new Random();
 
         /// <summary>In [0, 1).</summary>
         public static float GetFastRandomFloat()

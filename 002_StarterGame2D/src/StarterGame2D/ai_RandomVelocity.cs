@@ -125,9 +125,9 @@ namespace StarterGame2D
             _sceneObject.Physics.VelocityX = vec.X*speed;
             _sceneObject.Physics.VelocityY = vec.Y*speed;
             
-            // Unlike angle and speed, _minRotationSpeed is not added back, so with the defaults
-            // -90 and 90 the spin runs from 0 to 180, never negative.
-            _sceneObject.Physics.AngularVelocity = ((_maxRotationSpeed-_minRotationSpeed) * rand);
+            // Like angle and speed, the spin runs from its minimum to its maximum: -90 to 90 with
+            // the defaults.
+            _sceneObject.Physics.AngularVelocity = ((_maxRotationSpeed-_minRotationSpeed) * rand) + _minRotationSpeed;
 
             return true;
         }

@@ -122,6 +122,12 @@ namespace StarterGame2D
         public override void CopyTo(TorqueComponent obj)
         {
             base.CopyTo(obj);
+            ai_SpawnOutside copy = obj as ai_SpawnOutside;
+            copy.SpawnTemplate = SpawnTemplate;
+            copy.Target = Target;
+            copy.SpawnTime = SpawnTime;
+            copy.SpawnVariance = SpawnVariance;
+            copy.Enable = Enable;
         }
 
         protected override bool _OnRegister(TorqueObject owner)

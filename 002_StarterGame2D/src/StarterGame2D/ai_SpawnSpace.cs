@@ -153,13 +153,13 @@ namespace StarterGame2D
 
       #region ResetTimes
       /// <summary>
-      /// Restores SpawnTime to the value captured at registration, after difficulty scaling, and
-      /// zeroes the timer. _fireTime keeps its current value.
+      /// Restores SpawnTime and SpawnVariance to the values captured at registration, after
+      /// difficulty scaling, and zeroes the timer. _fireTime keeps its current value.
       /// </summary>
       public void ResetTimes()
       {
          SpawnTime = _resetTime;
-         SpawnVariance = _spawnVariance;
+         SpawnVariance = _resetVaraince;
          _currentTime = 0;
       }
       #endregion

@@ -137,7 +137,8 @@ namespace StarterGame2D
             copy.MaxHitPoints = MaxHitPoints;
             copy.Points = Points;
             copy.DestructionEffect = DestructionEffect;
-            
+            copy.OnHitEffect = OnHitEffect;
+            copy.ThePlayer = ThePlayer;
             copy.HitEffect1 = HitEffect1;
             copy.HitEffect2 = HitEffect2;
             copy.HitEffect3 = HitEffect3;
