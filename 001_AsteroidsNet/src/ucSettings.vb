@@ -56,11 +56,12 @@ Public Class ucSettings
                 txtName2.Text = GetSetting("InvaderNet", "Settings", "Name2", "")
                 txtName3.Text = GetSetting("InvaderNet", "Settings", "Name3", "")
                 txtName4.Text = GetSetting("InvaderNet", "Settings", "Name4", "")
-                ' Colors are stored by the name that BackColor.Name gave in WriteToRegistry.
-                btnColor1.BackColor = Color.FromName(GetSetting("InvaderNet", "Settings", "Color1", ""))
-                btnColor2.BackColor = Color.FromName(GetSetting("InvaderNet", "Settings", "Color2", ""))
-                btnColor3.BackColor = Color.FromName(GetSetting("InvaderNet", "Settings", "Color3", ""))
-                btnColor4.BackColor = Color.FromName(GetSetting("InvaderNet", "Settings", "Color4", ""))
+                ' Colors are stored as WriteToRegistry wrote them: a known color by its name, any
+                ' other as #RRGGBB.
+                btnColor1.BackColor = ColorTranslator.FromHtml(GetSetting("InvaderNet", "Settings", "Color1", ""))
+                btnColor2.BackColor = ColorTranslator.FromHtml(GetSetting("InvaderNet", "Settings", "Color2", ""))
+                btnColor3.BackColor = ColorTranslator.FromHtml(GetSetting("InvaderNet", "Settings", "Color3", ""))
+                btnColor4.BackColor = ColorTranslator.FromHtml(GetSetting("InvaderNet", "Settings", "Color4", ""))
                 ' The key code is stored as a number and shown by its Keys name, so 32 becomes
                 ' "Space" and 65 becomes "A". An empty or non-numeric value makes CInt throw, and
                 ' the remaining buttons keep their designer values.
@@ -124,10 +125,10 @@ Public Class ucSettings
             SaveSetting("InvaderNet", "Settings", "Name2", txtName2.Text)
             SaveSetting("InvaderNet", "Settings", "Name3", txtName3.Text)
             SaveSetting("InvaderNet", "Settings", "Name4", txtName4.Text)
-            SaveSetting("InvaderNet", "Settings", "Color1", btnColor1.BackColor.Name)
-            SaveSetting("InvaderNet", "Settings", "Color2", btnColor2.BackColor.Name)
-            SaveSetting("InvaderNet", "Settings", "Color3", btnColor3.BackColor.Name)
-            SaveSetting("InvaderNet", "Settings", "Color4", btnColor4.BackColor.Name)
+            SaveSetting("InvaderNet", "Settings", "Color1", ColorTranslator.ToHtml(btnColor1.BackColor))
+            SaveSetting("InvaderNet", "Settings", "Color2", ColorTranslator.ToHtml(btnColor2.BackColor))
+            SaveSetting("InvaderNet", "Settings", "Color3", ColorTranslator.ToHtml(btnColor3.BackColor))
+            SaveSetting("InvaderNet", "Settings", "Color4", ColorTranslator.ToHtml(btnColor4.BackColor))
             SaveSetting("InvaderNet", "Settings", "b1", btn1.Tag.ToString)
             SaveSetting("InvaderNet", "Settings", "b2", btn2.Tag.ToString)
             SaveSetting("InvaderNet", "Settings", "b3", btn3.Tag.ToString)

@@ -77,7 +77,7 @@ Partial Public Class TopScore
                 MyRank = retorna_substring(MyString, ";", 1)
                 MyWho = retorna_substring(MyString, ";", 2)
                 MyScore = Val(retorna_substring(MyString, ";", 3))
-                If Val(NewScore.Text) >= MyScore And MyBoolean = False Then
+                If NewScore.Text <> "" And Val(NewScore.Text) >= MyScore And MyBoolean = False Then
                     MyBoolean = True
                     ' Ties go above: the new score takes the first row whose stored score it
                     ' equals or beats. MyNum then steps past that row, so every later file entry
@@ -99,8 +99,9 @@ Partial Public Class TopScore
             Leitor.Close()
         End If
         ' The table is not full and the score beat no one, so it goes in the next free row. With
-        ' no file, MyNum is 0 and the score becomes rank 1.
-        If MyNum < 10 And MyBoolean = False Then
+        ' no file, MyNum is 0 and the score becomes rank 1. With no new score the table is only
+        ' shown.
+        If NewScore.Text <> "" And MyNum < 10 And MyBoolean = False Then
             MyNum = MyNum + 1
             MyResult(MyNum, 0) = MyNum
             MyResult(MyNum, 1) = ""
