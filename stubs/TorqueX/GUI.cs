@@ -3,6 +3,7 @@
 using System;
 using System.Collections.Generic;
 using System.IO;
+using System.Linq;
 using System.Text;
 using GarageGames.Torque.Core;
 using GarageGames.Torque.MathUtil;
@@ -183,9 +184,11 @@ namespace GarageGames.Torque.GUI
 
         public TextRenderer Renderer { get; } = new TextRenderer();
 
-        /// <summary>Shows the control as the screen; the dialogs over the old one go.</summary>
+        /// <summary>Shows the control as the screen; the old one, also where it made itself a child of the canvas, and the dialogs over it go.</summary>
         public void SetContentControl(GUIControl control)
         {
+            if (ContentControl != null && ContentControl != control && ContentControl.Folder == this)
+                ContentControl.Folder = null;
             ContentControl = control;
             _dialogs.Clear();
         }
@@ -212,7 +215,9 @@ namespace GarageGames.Torque.GUI
             shown.AddRange(_dialogs);
             foreach (GUIControl control in shown)
                 control.OnRender(control.Position, screen);
-            OnRender(Vector2.Zero, screen);
+            foreach (GUIControl control in Controls.ToArray())
+                if (control.Visible && !shown.Contains(control))
+                    control.OnRender(control.Position, screen);
             Renderer.Render(this);
         }
     }
@@ -245,7 +250,7 @@ namespace GarageGames.Torque.GUI
             foreach (GUIControl dialog in canvas.DialogControls)
                 parts.Add(Describe(dialog));
             foreach (GUIControl control in canvas.Controls)
-                if (control.Visible)
+                if (control.Visible && control != canvas.ContentControl && !canvas.DialogControls.Contains(control))
                     parts.Add(Describe(control));
             return string.Join(" | ", parts);
         }
@@ -261,7 +266,13 @@ namespace GarageGames.Torque.GUI
         {
             GUIBitmap bitmap = control as GUIBitmap;
             if (bitmap != null && !string.IsNullOrEmpty(bitmap.Bitmap))
+            {
                 line.Append(' ').Append(bitmap.Bitmap.Substring(bitmap.Bitmap.LastIndexOfAny(new[] { '\\', '/' }) + 1));
+                // A bitmap not sized to its image is drawn at the Size it was given (bars, icons): its width follows.
+                GUIBitmapStyle style = bitmap.Style as GUIBitmapStyle;
+                if (bitmap.Size.X > 0 && (style == null || !style.SizeToBitmap))
+                    line.Append(':').Append((int)Math.Round(bitmap.Size.X));
+            }
             GUIText text = control as GUIText;
             if (text != null && !string.IsNullOrEmpty(text.Text))
                 line.Append(" \"").Append(text.Text).Append('"');
