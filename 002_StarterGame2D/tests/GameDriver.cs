@@ -1,10 +1,12 @@
 using System;
 using System.Collections.Generic;
 using System.IO;
+using GarageGames.Torque.Core;
 using GarageGames.Torque.GameUtil;
 using GarageGames.Torque.GUI;
 using GarageGames.Torque.Sim;
 using GarageGames.Torque.Util;
+using GarageGames.Torque.T2D;
 using GarageGames.Torque.XNA;
 using Microsoft.Xna.Framework.GamerServices;
 using Microsoft.Xna.Framework.Storage;
@@ -87,12 +89,64 @@ namespace StarterGame2D.Tests
             Engine.Step();
         }
 
+        /// <summary>The space map with its spawner off, so that only what a test places is about.</summary>
+        public static GameDriver QuietSpace(int difficulty = 1)
+        {
+            GameDriver game = new GameDriver().Level(Scene.SpaceMapPath, Scene.SpaceMap, difficulty);
+            Scene.Find<ai_SpawnSpace>("nme_spawn").Enable = false;
+            return game;
+        }
+
+        /// <summary>A live clone of a template at a place, as the game's spawners make them.</summary>
+        public static T2DSceneObject Spawn(string template, float x, float y)
+        {
+            return Scene.Register(((T2DSceneObject)Scene.Find(template).Clone()).At(x, y));
+        }
+
+        public static List<T2DSceneObject> Live(Func<T2DSceneObject, bool> which)
+        {
+            return TorqueObjectDatabase.Instance.FindRegisteredObjects<T2DSceneObject>().FindAll(o => which(o));
+        }
+
+        public string LastSound
+        {
+            get { return Game.Instance.SoundGroup.LastCue; }
+        }
+
         /// <summary>Through both splashes and the start screen.</summary>
         public GameDriver ToMainMenu()
         {
             Seconds(8.2);
             Tap(XGamePadDevice.GamePadObjects.Start);
             return this;
+        }
+
+        /// <summary>Random numbers told in advance: each whole number asked for is the next of Ints, each fraction is Fraction.</summary>
+        public sealed class Rolls : Random
+        {
+            readonly Queue<int> _ints;
+
+            public Rolls(params int[] ints)
+            {
+                _ints = new Queue<int>(ints);
+            }
+
+            public double Fraction { get; set; } = 0.5;
+
+            public override int Next(int maxValue)
+            {
+                return _ints.Dequeue();
+            }
+
+            public override int Next(int minValue, int maxValue)
+            {
+                return _ints.Dequeue();
+            }
+
+            public override double NextDouble()
+            {
+                return Fraction;
+            }
         }
 
         sealed class LineWriter : StringWriter

@@ -100,7 +100,7 @@ namespace StarterGame2D.Tests
         }
 
         /// <summary>The camera, the hero with its gun, the pickups' templates and the game holder with the level's control component.</summary>
-        static void Common(TorqueComponent levelControl)
+        static void Common(Action level, TorqueComponent levelControl)
         {
             Register(new T2DSceneCamera { Name = "Camera", Extent = new Vector2(160, 90) });
             T2DSceneObject gun = Make("PlayerGun", 2, null,
@@ -120,6 +120,7 @@ namespace StarterGame2D.Tests
             Make("BombPickup", 2, "BonusPickup", Collides("hero"), new gp_BombBonus { FadeSeconds = 10, CollisionEffect = Bomb() });
             Make("WeaponPickup", 2, "BonusPickup", Collides("hero"),
                 new gp_WeaponBonus { Projectile = Find("PlayerBullet"), ProjectileCount = 3, FireRate = 0.1f, ProjectileSpeed = 150, FadeSeconds = 10 });
+            level();
             T2DSceneObject holder = Make("gamePlayHolder", 0, null,
                 new gp_PlayerComponent { Playa = hero, SpawnSafe = Find("SpawnSafe"), StartHitPoints = 100, KillEmAll = true });
             if (levelControl != null)
@@ -130,10 +131,16 @@ namespace StarterGame2D.Tests
         /// <summary>The bomb's blast: a big shot that takes 10 from every enemy it covers.</summary>
         static T2DSceneObject Bomb()
         {
-            return Make("Blast", 200, null, Collides("nme"), new gp_DealsDamage { HitPoints = 10 }, new gp_FadeAway { FadeSeconds = 0 });
+            return Make("Blast", 200, null, Collides("nme"), new gp_DealsDamage { HitPoints = 10 }, new gp_FadeAway { FadeSeconds = 1 });
         }
 
         public static void SpaceMap()
+        {
+            Common(SpaceObjects, new SpaceControlComponent());
+            Find<ai_SpawnSpace>("nme_spawn").Target = Find("hero");
+        }
+
+        static void SpaceObjects()
         {
             Register(Make("IcePlanet", 20, null).At(200, 0));
             Register(Make("JunglePlanet", 20, null).At(0, 150));
@@ -146,8 +153,6 @@ namespace StarterGame2D.Tests
                 SpawnTemplate3 = Enemy("spaceEnemy3"), SpawnTemplate4 = Enemy("spaceEnemy4"),
                 SpawnTime = 2, SpawnVariance = 1, Enable = true,
             }));
-            Common(new SpaceControlComponent());
-            Find<ai_SpawnSpace>("nme_spawn").Target = Find("hero");
         }
 
         /// <summary>A planet: every spawn template the control components name, the boss with its mounts, and the planet's control component.</summary>
@@ -155,28 +160,31 @@ namespace StarterGame2D.Tests
         {
             return () =>
             {
-                foreach (string name in new[] { "3LD", "3RD", "3LU", "3RU", "3TR", "3TL", "3BR", "3BL", "2L", "2R", "1A", "1B", "1C", "1D", "6L", "6R" })
-                    Enemy("spawn_" + name);
-                foreach (string name in new[] { "Spawn_5A", "Spawn_5B", "Spawn_5C", "Spawn_5D", "sineSpawnLeft", "sineSpawnRight" })
-                    Enemy(name);
-                Effect("Electric");
-                T2DSceneObject ship = Make("bossShip", 50, "boss", new T2DPhysicsComponent(), new BossCountComponent(), boss,
-                    new gp_Shadow { Shadow = Find("Shadow"), Angle = 135, Offset = 10, Percent = 85 });
-                int i = 0;
-                foreach (string point in new[] { "Engine1", "Engine2", "Engine3", "Engine4", "Engine5", "Engine6", "Gun1", "Gun2", "Gun3", "Gun4", "Gun5", "Launcher1", "LinkPoint8", "LinkPoint9" })
-                {
-                    ship.LinkPoints[point] = new Vector2(-20 + 3 * i++, 10);
-                    bool gun = point.StartsWith("Gun") && point[3] - '0' <= guns;
-                    T2DSceneObject part = gun
-                        ? Make(null, 2, "nme", Collides("hero"), new gp_TakesDamage { HitPoints = 2, MaxHitPoints = 2, Points = 500, DestructionEffect = Effect(null) })
-                        : Make(null, 2, null);
-                    part.Mount(ship, point, true);
-                }
-                T2DSceneObject control = Make(planet + "Control", 0, null);
-                Common(null);
-                control.Components.AddComponent(Control(planet));
-                Register(control);
+                Common(() => PlanetObjects(boss, guns), null);
+                // after the hero, whom it watches
+                Register(Make(planet + "Control", 0, null, Control(planet)));
             };
+        }
+
+        static void PlanetObjects(TorqueComponent boss, int guns)
+        {
+            foreach (string name in new[] { "3LD", "3RD", "3LU", "3RU", "3TR", "3TL", "3BR", "3BL", "2L", "2R", "1A", "1B", "1C", "1D", "6L", "6R" })
+                Enemy("spawn_" + name);
+            foreach (string name in new[] { "Spawn_5A", "Spawn_5B", "Spawn_5C", "Spawn_5D", "sineSpawnLeft", "sineSpawnRight" })
+                Enemy(name);
+            Effect("Electric");
+            T2DSceneObject ship = Make("bossShip", 50, "boss", new T2DPhysicsComponent(), new BossCountComponent(), boss,
+                new gp_Shadow { Shadow = Find("Shadow"), Angle = 135, Offset = 10, Percent = 85 });
+            int i = 0;
+            foreach (string point in new[] { "Engine1", "Engine2", "Engine3", "Engine4", "Engine5", "Engine6", "Gun1", "Gun2", "Gun3", "Gun4", "Gun5", "Launcher1", "LinkPoint8", "LinkPoint9" })
+            {
+                ship.LinkPoints[point] = new Vector2(-20 + 3 * i++, 10);
+                bool gun = point.StartsWith("Gun") && point[3] - '0' <= guns;
+                T2DSceneObject part = gun
+                    ? Make(null, 2, "nme", Collides("hero"), new gp_TakesDamage { HitPoints = 2, MaxHitPoints = 2, Points = 500, DestructionEffect = Effect(null) })
+                    : Make(null, 2, null);
+                part.Mount(ship, point, true);
+            }
         }
 
         static TorqueComponent Control(string planet)
