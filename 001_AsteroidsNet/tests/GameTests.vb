@@ -102,7 +102,9 @@ Public Class GameTests
         Dim Saucer As New Saucer(New Size(80, 20), Ship, 4, Area, Field(Of TypedCollections.InterfaceCollections.iDrawableCollection)(Game, "_Drawables"), Field(Of iMovableCollection)(Game, "_Movables"), 3)
         Saucer.MaxVelocity = 4
         Saucers.Add(Saucer)
-        Assert.Equal(New Point(400, 300), Saucer.Position)
+        Dim Distance As Integer = InvaderMovingObject.LengthBetweenInPixels(Saucer, Ship)
+        Tick(Game, 5)
+        Assert.True(InvaderMovingObject.LengthBetweenInPixels(Saucer, Ship) < Distance)
         ShootAt(Ship, Saucer)
         Tick(Game)
         Assert.Equal(500, Ship.Score)
@@ -136,5 +138,21 @@ Public Class GameTests
         Assert.Equal(0, Ships(Game).Count)
         Assert.Equal(2, Over.Count)
         Assert.Contains(Ship, Over.Cast(Of PlayerShip)())
+    End Sub
+
+    <Fact>
+    Public Sub RocksWrapOnceFullyPastAnEdgeAndCollideWithinHalfTheirWidths()
+        Dim Rock As New Asteroid(1, Area, CDec(Math.PI / 2), Nothing, 1)
+        Assert.Equal(New Size(25, 25), SizeOf(Rock))
+        Rock.Position = New Point(Area.Width - 1, 300)
+        Rock.Move()
+        Assert.InRange(Rock.Position.X, -25, -1)
+        Dim Big As New Asteroid(2, Area, 0, Nothing, 1)
+        Dim Other As New Asteroid(2, Area, 0, Nothing, 1)
+        Big.Position = New Point(100, 300)
+        Other.Position = New Point(149, 300)
+        Assert.True(InvaderMovingObject.Collide(Big, Other))
+        Other.Position = New Point(150, 300)
+        Assert.False(InvaderMovingObject.Collide(Big, Other))
     End Sub
 End Class
