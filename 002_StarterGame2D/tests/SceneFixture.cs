@@ -44,6 +44,15 @@ namespace StarterGame2D.Tests
             return obj;
         }
 
+        /// <summary>A component made from its type's name with its properties set, as a scene file makes one.</summary>
+        public static TorqueComponent Component(string typeName, object properties)
+        {
+            TorqueComponent component = (TorqueComponent)Activator.CreateInstance(typeof(Game).Assembly.GetType("StarterGame2D." + typeName), true);
+            foreach (var property in properties.GetType().GetProperties())
+                component.GetType().GetProperty(property.Name).SetValue(component, property.GetValue(properties));
+            return component;
+        }
+
         public static T Register<T>(T obj) where T : TorqueObject
         {
             TorqueObjectDatabase.Instance.Register(obj);
