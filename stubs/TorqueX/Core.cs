@@ -185,27 +185,26 @@ namespace GarageGames.Torque.Core
             }
         }
 
-        /// <summary>Unregisters the scene's objects and forgets its names.</summary>
+        /// <summary>Unregisters the scene's objects (they are not deleted, so nothing they leave on deletion appears) and forgets its names.</summary>
         internal void Unload(TorqueSceneData scene)
         {
-            foreach (TorqueObject obj in scene.Objects)
+            CurrentScene = null;
+            foreach (TorqueObject obj in new List<TorqueObject>(scene.Objects))
             {
-                obj.MarkForDelete = true;
+                Unregister(obj);
                 if (obj.Name != null && _named.TryGetValue(obj.Name, out TorqueObject named) && named == obj)
                     _named.Remove(obj.Name);
-            }
-            DeleteMarkedObjects();
-            foreach (TorqueObject obj in scene.Objects)
                 obj.Scene = null;
+            }
             scene.Objects.Clear();
         }
 
         /// <summary>Unregisters every object: the engine that held them is shut down.</summary>
         internal void UnregisterAll()
         {
+            CurrentScene = null;
             foreach (TorqueObject obj in _registered.ToArray())
-                obj.MarkForDelete = true;
-            DeleteMarkedObjects();
+                Unregister(obj);
         }
 
         /// <summary>Registers the object and its components; false if it was registered already or a component refused.</summary>
