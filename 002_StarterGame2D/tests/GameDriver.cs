@@ -121,7 +121,7 @@ namespace StarterGame2D.Tests
             return this;
         }
 
-        /// <summary>Random numbers told in advance: each whole number asked for is the next of Ints, each fraction is Fraction.</summary>
+        /// <summary>Random numbers told in advance: each whole number asked for is the next of the ints, round and round; each fraction is Fraction.</summary>
         public sealed class Rolls : Random
         {
             readonly Queue<int> _ints;
@@ -135,12 +135,13 @@ namespace StarterGame2D.Tests
 
             public override int Next(int maxValue)
             {
+                _ints.Enqueue(_ints.Peek());
                 return _ints.Dequeue();
             }
 
             public override int Next(int minValue, int maxValue)
             {
-                return _ints.Dequeue();
+                return Next(maxValue);
             }
 
             public override double NextDouble()
