@@ -69,10 +69,11 @@ namespace StarterGame2D.Tests
         }
 
         /// <summary>A new game at that difficulty, then the level loaded as the load screens load it, under the play screen.</summary>
-        public GameDriver Level(string path, Action build, int difficulty = 1)
+        public GameDriver Level(string path, Action build, int difficulty = 1, int planetsDone = 0)
         {
             Game.Instance.newGame();
             Game.Instance.Difficulty = difficulty;
+            Game.Instance.PlanetDone = planetsDone;
             Game.Instance.Lives = 2;
             Game.Instance.SceneLoader.Builders[path] = build;
             Game.Instance.SceneLoader.Load(path);

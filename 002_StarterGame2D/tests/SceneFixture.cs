@@ -196,6 +196,25 @@ namespace StarterGame2D.Tests
             }
         }
 
+        public static string PlanetPath(string planet)
+        {
+            return "data\\levels\\" + planet + "Planet.txscene";
+        }
+
+        /// <summary>The boss the planet's scene would carry: boss 1 to 4 with three guns at Gun1-3.</summary>
+        public static TorqueComponent Boss(int number)
+        {
+            return Component("Boss_" + number + "_Component", new { GunCount = 3, Speed = 10f, DestructionEffect = Effect(null), DestructionSound = GameJunkCompnent.GameSounds.explosion03 });
+        }
+
+        /// <summary>The builders of every level scene.</summary>
+        public static void AllLevels(GameDriver game)
+        {
+            Game.Instance.SceneLoader.Builders[SpaceMapPath] = SpaceMap;
+            for (int i = 0; i < 4; i++)
+                Game.Instance.SceneLoader.Builders[PlanetPath(Planets[i])] = Planet(Planets[i], Boss(i + 1), 3);
+        }
+
         static TorqueComponent Control(string planet)
         {
             T2DSceneObject hero = Find("hero");

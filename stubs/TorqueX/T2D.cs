@@ -372,10 +372,14 @@ namespace GarageGames.Torque.T2D
                 if (trigger != null)
                     trigger.Check(obj, objects);
             }
-            List<T2DSceneObject> colliders = objects.FindAll(o => o.Collision != null && o.CollisionsEnabled);
-            foreach (T2DSceneObject ours in colliders)
-                foreach (T2DSceneObject theirs in colliders)
-                    Collide(ours, theirs);
+            List<KeyValuePair<T2DSceneObject, T2DCollisionComponent>> colliders = new List<KeyValuePair<T2DSceneObject, T2DCollisionComponent>>();
+            foreach (T2DSceneObject obj in objects)
+                if (obj.CollisionsEnabled && obj.Collision != null)
+                    colliders.Add(new KeyValuePair<T2DSceneObject, T2DCollisionComponent>(obj, obj.Collision));
+            foreach (KeyValuePair<T2DSceneObject, T2DCollisionComponent> ours in colliders)
+                if (ours.Value.OnCollision != null || ours.Value.ResolveCollision != null)
+                    foreach (KeyValuePair<T2DSceneObject, T2DCollisionComponent> theirs in colliders)
+                        Collide(ours.Key, ours.Value, theirs.Key);
         }
 
         static void UpdateMounts(T2DSceneObject obj)
@@ -385,9 +389,8 @@ namespace GarageGames.Torque.T2D
             obj.UpdateMount();
         }
 
-        static void Collide(T2DSceneObject ours, T2DSceneObject theirs)
+        static void Collide(T2DSceneObject ours, T2DCollisionComponent collision, T2DSceneObject theirs)
         {
-            T2DCollisionComponent collision = ours.Collision;
             Vector2 contact;
             if (ours == theirs || ours.MarkForDelete || theirs.MarkForDelete || ours.MountedTo == theirs || theirs.MountedTo == ours
                 || (collision.CollidesWith != null && !theirs.TestObjectType(collision.CollidesWith)) || !ours.Overlaps(theirs, out contact))
