@@ -96,8 +96,32 @@ namespace GarageGames.Torque.GUI
 
     public class GUISceneview : GUIControl
     {
-        public T2DSceneCamera Camera { get; set; }
+        T2DSceneCamera _camera;
+
+        /// <summary>The camera it looks through; without one set, the scene's camera (the object named "Camera").</summary>
+        public T2DSceneCamera Camera
+        {
+            get { return _camera ?? TorqueObjectDatabase.Instance.FindObject<T2DSceneCamera>("Camera"); }
+            set { _camera = value; }
+        }
+
+        /// <summary>The types it shows; null: every type.</summary>
         public TorqueObjectType RenderMask { get; set; }
+
+        /// <summary>What it draws: the visible registered objects of its types inside its camera's view.</summary>
+        public List<T2DSceneObject> ShownObjects
+        {
+            get
+            {
+                T2DSceneCamera camera = Camera;
+                if (camera == null || !camera.IsRegistered)
+                    return new List<T2DSceneObject>();
+                return TorqueObjectDatabase.Instance.FindRegisteredObjects<T2DSceneObject>().FindAll(o =>
+                    o != camera && o.Visible && (RenderMask == null || o.TestObjectType(RenderMask))
+                    && o.Position.X >= camera.SceneMin.X && o.Position.Y >= camera.SceneMin.Y
+                    && o.Position.X <= camera.SceneMax.X && o.Position.Y <= camera.SceneMax.Y);
+            }
+        }
     }
 
     public class GUIStyle
@@ -174,6 +198,12 @@ namespace GarageGames.Torque.GUI
         readonly List<GUIControl> _dialogs = new List<GUIControl>();
 
         public static GUICanvas Instance { get; internal set; }
+
+        /// <summary>The canvas is the root folder: a control put in it is drawn over every screen.</summary>
+        public new GUIControl Folder
+        {
+            get { return this; }
+        }
 
         public GUIControl ContentControl { get; private set; }
 
