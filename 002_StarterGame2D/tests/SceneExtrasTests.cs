@@ -64,5 +64,26 @@ namespace StarterGame2D.Tests
             game.Seconds(0.1);
             Assert.False(flash.IsRegistered);
         }
+
+        [Fact]
+        public void TheScenesHooksWrapAtTheWorldLimitDealFixedDamageAndSteerAwayFromWhatIsHit()
+        {
+            GameDriver game = GameDriver.QuietSpace();
+            T2DSceneObject rock = Scene.Register(Scene.Make(null, 4, null, new T2DPhysicsComponent { Velocity = new Vector2(30, 0) },
+                new T2DWorldLimitComponent { MoveLimitMin = new Vector2(-50), MoveLimitMax = new Vector2(50), OnWorldLimit = GameJunkCompnent.WorldWrapLimit }).At(0, 20));
+            T2DSceneObject mine = Scene.Register(Scene.Make(null, 2, null, new T2DCollisionComponent
+            {
+                CollidesWith = Scene.Type("hero"), OnCollision = GameJunkCompnent.DoDamage_10, ResolveCollision = T2DPhysicsComponent.KillCollision,
+            }));
+            Scene.Register(Scene.Make(null, 4, "wall", new T2DCollisionComponent()).At(-40, -40));
+            T2DSceneObject probe = Scene.Register(Scene.Make(null, 4, null, new T2DCollisionComponent { CollidesWith = Scene.Type("wall"), OnCollision = GameJunkCompnent.SteerCollision }).At(-43, -40));
+
+            game.Seconds(0.05);
+            Assert.Equal(90, Scene.Find<gp_TakesDamage>("hero").HitPoints);
+            Assert.False(mine.IsRegistered);
+            Assert.Equal(-8 * 3, probe.Rotation);                         // the wall on its right: 8 degrees left a tick
+            game.Seconds(1.6);
+            Assert.InRange(rock.Position.X, -46, -40);                    // its right edge passed 50: back in on the left
+        }
     }
 }
