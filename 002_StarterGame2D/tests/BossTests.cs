@@ -52,6 +52,8 @@ namespace StarterGame2D.Tests
             Assert.True(boss.Size.Y < 50);
             float offset = boss.Components.FindComponent<gp_Shadow>().Offset;
             Assert.Equal(10 * System.Math.Pow(number == 1 ? 0.995 : 0.9, 6), offset, 3);   // six ticks of the crash: the shadow closes in
+            T2DSceneObject shadow = GameDriver.Live(o => o.Size.X > 35 && o.Size.X < 43).Single();
+            Assert.Equal(offset, Vector2.Distance(shadow.Position, boss.Position), 0);
 
             game.Seconds(2.3);
             Assert.False(boss.IsRegistered);

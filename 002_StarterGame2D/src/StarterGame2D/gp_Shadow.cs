@@ -65,7 +65,7 @@ namespace StarterGame2D
         public float Offset
         {
             get { return _offset; }
-            set { _offset = value; }
+            set { _offset = value; _shadPos = T2DVectorUtil.VectorFromAngle(_angle) * value; }
         }
            
         
