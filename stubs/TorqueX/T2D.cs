@@ -264,8 +264,6 @@ namespace GarageGames.Torque.T2D
     {
         /// <summary>Only OnWorldLimit runs.</summary>
         Null,
-        /// <summary>The object is held at the limit.</summary>
-        Clamp,
         /// <summary>The object is deleted.</summary>
         Kill,
     }
@@ -302,8 +300,6 @@ namespace GarageGames.Torque.T2D
             }
             if (LimitMode == T2DWorldLimitMode.Kill)
                 obj.MarkForDelete = true;
-            else if (LimitMode == T2DWorldLimitMode.Clamp)
-                obj.Position = Vector2.Clamp(obj.Position, min, Vector2.Max(min, max));
         }
     }
 
