@@ -187,6 +187,7 @@ Public Class Game
             If Saucer.Energi = 0 Then
                 PreDraw(Saucer)
                 _Saucers.Remove(Saucer)
+                ClearShots(Saucer, True)
             End If
         End If
     End Sub
@@ -199,9 +200,7 @@ Public Class Game
             RaiseEvent ScoreChange(PlayerShip)
             If PlayerShip.Lives = 0 Then
                 _PlayerShipsDead.Add(PlayerShip)
-                For Each Shot As ShootingShip.Shot In PlayerShip.Shots
-                    PreDraw(Shot, True) '   Remove shots from area
-                Next
+                ClearShots(PlayerShip, True) '   Remove shots from area
                 _PlayerShips.Remove(PlayerShip)
                 If _PlayerShips.Count = 0 Then
                     RaiseEvent GameOver(_PlayerShipsDead)
@@ -339,14 +338,14 @@ Public Class Game
         PreDraw(AsteroidToDivide, True) ' Remove this asteroid
         _Asteroids.Remove(AsteroidToDivide) ' Remove this asteroid
     End Sub
-    Private Sub ClearShots(ByVal FireingObject As Asteroids_Net.Interfaces.iCanFire)
+    Private Sub ClearShots(ByVal FireingObject As Asteroids_Net.Interfaces.iCanFire, Optional ByVal AllShots As Boolean = False)
         For Each Shot As ShootingShip.Shot In FireingObject.Shots
-            If Shot.OutOfGameArea Then
+            If Shot.OutOfGameArea OrElse AllShots Then
                 PreDraw(Shot, True)
                 ' Removing ends this enumeration, so scanning restarts by recursion and the
-                ' current loop exits. Depth equals the number of shots out of the area.
+                ' current loop exits. Depth equals the number of shots removed.
                 FireingObject.Shots.Remove(Shot)
-                ClearShots(FireingObject)
+                ClearShots(FireingObject, AllShots)
                 Exit For
             End If
         Next

@@ -141,6 +141,27 @@ Public Class GameTests
     End Sub
 
     <Fact>
+    Public Sub TheShotsOfAShipOutOfLivesAndOfAShotDownSaucerLeaveTheGame()
+        Dim Game As Game = NewGame(2, 1)
+        Dim Ship As PlayerShip = Ships(Game)(0)
+        Dim Movables As iMovableCollection = Field(Of iMovableCollection)(Game, "_Movables")
+        Ship.Shots.Add(New ShootingShip.Shot(Ship, Area, New Point(400, 100), 0, 0, Color.Yellow, New Size(10, 10)))
+        While Ship.Lives > 0
+            Ship.Position = OnlyRock(Game, 3, New Point(400, 300)).Position
+            Tick(Game)
+        End While
+        Dim Saucer As New Saucer(New Size(80, 20), Ships(Game)(0), 4, Area, Field(Of TypedCollections.InterfaceCollections.iDrawableCollection)(Game, "_Drawables"), Movables, 1)
+        Field(Of TypedCollections.ObjectCollections.SaucerCollection)(Game, "_Saucers").Add(Saucer)
+        Saucer.Shots.Add(New ShootingShip.Shot(Saucer, Area, New Point(100, 500), 0, 0, Color.Red, New Size(10, 10)))
+        ShootAt(Ships(Game)(0), Saucer)
+        Tick(Game)
+        Assert.Equal(0, Saucer.Energi)
+        For Each Item As Object In Movables
+            If TypeOf Item Is ShootingShip.Shot Then Assert.False(DirectCast(Item, ShootingShip.Shot).Owner Is Ship OrElse DirectCast(Item, ShootingShip.Shot).Owner Is Saucer)
+        Next
+    End Sub
+
+    <Fact>
     Public Sub RocksWrapOnceFullyPastAnEdgeAndCollideWithinHalfTheirWidths()
         Dim Rock As New Asteroid(1, Area, CDec(Math.PI / 2), Nothing, 1)
         Assert.Equal(New Size(25, 25), SizeOf(Rock))
