@@ -65,6 +65,8 @@ namespace StarterGame2D.Tests
             Assert.IsType<GuiHighScoresScreen2>(game.Screen);
             Assert.Equal(1, game.Engine.GameTimeScale);
             Assert.False(hero.IsRegistered);
+            game.Tap(Pad.A);
+            Assert.IsType<GuiMainMenu>(game.Screen);
         }
     }
 }

@@ -34,6 +34,9 @@ namespace GarageGames.Torque.Sim
         /// <summary>The move that BindMove bindings fill: the player's, once the map is a player's.</summary>
         internal Move Move { get; set; }
 
+        /// <summary>The player whose map this is, if any.</summary>
+        internal Player Player { get; set; }
+
         static long Key(int device, int objectId)
         {
             return ((long)device << 32) | (uint)objectId;
@@ -115,13 +118,17 @@ namespace GarageGames.Torque.Sim
             _stack.Remove(map);
         }
 
-        /// <summary>The last pushed map shadows all below it; with none pushed, the canvas content control's map is live.</summary>
+        /// <summary>
+        /// The last pushed map shadows all below it; with none pushed, the canvas content control's map is live.
+        /// A player's map goes quiet once the object the player controls is unregistered, as when its scene is unloaded.
+        /// </summary>
         public InputMap ActiveMap
         {
             get
             {
-                if (_stack.Count > 0)
-                    return _stack[_stack.Count - 1];
+                InputMap top = _stack.FindLast(m => m.Player == null || m.Player.ControlObject == null || m.Player.ControlObject.IsRegistered);
+                if (top != null)
+                    return top;
                 GUIControl content = GUICanvas.Instance == null ? null : GUICanvas.Instance.ContentControl;
                 return content == null ? null : content.InputMap;
             }

@@ -121,6 +121,7 @@ namespace GarageGames.Torque.Sim
                 if (value != null)
                 {
                     value.Move = Move;
+                    value.Player = this;
                     InputManager.Instance.PushInputMap(value);
                 }
             }
