@@ -31,10 +31,7 @@ namespace GarageGames.Torque.Sim
 
         readonly Dictionary<long, Binding> _bindings = new Dictionary<long, Binding>();
 
-        /// <summary>The move that BindMove bindings fill: the player's, once the map is a player's.</summary>
-        internal Move Move { get; set; }
-
-        /// <summary>The player whose map this is, if any.</summary>
+        /// <summary>The player whose map this is, if any: BindMove bindings fill that player's move.</summary>
         internal Player Player { get; set; }
 
         static long Key(int device, int objectId)
@@ -61,8 +58,8 @@ namespace GarageGames.Torque.Sim
                 return;
             if (binding.IsMove)
             {
-                if (Move != null)
-                    Move.Sticks[binding.Stick].Y = binding.MoveType == MoveMapTypes.Pri_Y_Axis ? value : -value;
+                if (Player != null)
+                    Player.Move.Sticks[binding.Stick].Y = binding.MoveType == MoveMapTypes.Pri_Y_Axis ? value : -value;
             }
             else if (make && binding.Make != null)
                 binding.Make();

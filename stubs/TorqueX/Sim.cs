@@ -120,7 +120,6 @@ namespace GarageGames.Torque.Sim
                 _inputMap = value;
                 if (value != null)
                 {
-                    value.Move = Move;
                     value.Player = this;
                     InputManager.Instance.PushInputMap(value);
                 }
