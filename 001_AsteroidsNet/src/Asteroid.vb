@@ -122,12 +122,12 @@ Partial Public Class Asteroid
                 PlayerCollision = False
                 For Each PlayerShip As PlayerShip In PlayerShips
                     If Asteroids_Net.InvaderMovingObject.Collide(PlayerShip, Asteroid) Then
-                        Me.Move ' Move this asteroid to try to unoverlap the shapes
-                        Me.Move ' Move this asteroid to try to unoverlap the shapes
-                        Me.Move ' Move this asteroid to try to unoverlap the shapes
-                        Me.Move ' Move this asteroid to try to unoverlap the shapes
-                        Me.Move ' Move this asteroid to try to unoverlap the shapes
-                        Me.Move ' Move this asteroid to try to unoverlap the shapes
+                        Asteroid.Move ' Move the new asteroid to try to unoverlap the shapes
+                        Asteroid.Move ' Move the new asteroid to try to unoverlap the shapes
+                        Asteroid.Move ' Move the new asteroid to try to unoverlap the shapes
+                        Asteroid.Move ' Move the new asteroid to try to unoverlap the shapes
+                        Asteroid.Move ' Move the new asteroid to try to unoverlap the shapes
+                        Asteroid.Move ' Move the new asteroid to try to unoverlap the shapes
                         PlayerCollision = True
                     End If
                 Next
@@ -149,12 +149,12 @@ Partial Public Class Asteroid
                 PlayerCollision = False
                 For Each PlayerShip As PlayerShip In PlayerShips
                     If Asteroids_Net.InvaderMovingObject.Collide(PlayerShip, Asteroid) Then
-                        Me.Move ' Move this asteroid to try to unoverlap the shapes
-                        Me.Move ' Move this asteroid to try to unoverlap the shapes
-                        Me.Move ' Move this asteroid to try to unoverlap the shapes
-                        Me.Move ' Move this asteroid to try to unoverlap the shapes
-                        Me.Move ' Move this asteroid to try to unoverlap the shapes
-                        Me.Move ' Move this asteroid to try to unoverlap the shapes
+                        Asteroid.Move ' Move the new asteroid to try to unoverlap the shapes
+                        Asteroid.Move ' Move the new asteroid to try to unoverlap the shapes
+                        Asteroid.Move ' Move the new asteroid to try to unoverlap the shapes
+                        Asteroid.Move ' Move the new asteroid to try to unoverlap the shapes
+                        Asteroid.Move ' Move the new asteroid to try to unoverlap the shapes
+                        Asteroid.Move ' Move the new asteroid to try to unoverlap the shapes
                         PlayerCollision = True
                     End If
                 Next

@@ -116,9 +116,9 @@ Public Class Game
         End Set
     End Property
     ''' <summary>
-    ''' GetAsyncKeyState also sets the low bit when the key was pressed since the last query. A
-    ''' result of exactly 1 means the key is no longer down, so the second check acts only on keys
-    ''' held now.
+    ''' GetAsyncKeyState also sets the low bit when the key was pressed since the last query. The
+    ''' first query clears that bit, so the second is 0 unless the key is held now, and only a key
+    ''' held now acts.
     ''' </summary>
     Private Sub Input()
         ' Get what keys are pressed GetAsyncKeyState returns
@@ -126,27 +126,27 @@ Public Class Game
         ' 10000000 00000000 when the key is in the down state
         For Each Playership As PlayerShip In _PlayerShips
             If GetAsyncKeyState(Playership._KeyFire) <> 0 Then
-                If GetAsyncKeyState(Playership._KeyFire) <> 1 Then
+                If GetAsyncKeyState(Playership._KeyFire) <> 0 Then
                     Playership.Fire()
                 End If
             End If
             If GetAsyncKeyState(Playership._KeyDecelerate) <> 0 Then
-                If GetAsyncKeyState(Playership._KeyDecelerate) <> 1 Then
+                If GetAsyncKeyState(Playership._KeyDecelerate) <> 0 Then
                     Playership.Speed_Change(Asteroids_Net.PlayerShip.SpeedChange.Minus, _ShipDecelerationAmount)
                 End If
             End If
             If GetAsyncKeyState(Playership._KeyAccelerate) <> 0 Then
-                If GetAsyncKeyState(Playership._KeyAccelerate) <> 1 Then
+                If GetAsyncKeyState(Playership._KeyAccelerate) <> 0 Then
                     Playership.Speed_Change(Asteroids_Net.PlayerShip.SpeedChange.Plus, _ShipAccelerationAmount)
                 End If
             End If
             If GetAsyncKeyState(Playership._KeyLeft) <> 0 Then
-                If GetAsyncKeyState(Playership._KeyLeft) <> 1 Then
+                If GetAsyncKeyState(Playership._KeyLeft) <> 0 Then
                     Playership.Direction_Change(Asteroids_Net.Ship.TurnChange.Left, _ShipTurnAmount)
                 End If
             End If
             If GetAsyncKeyState(Playership._KeyRight) <> 0 Then
-                If GetAsyncKeyState(Playership._KeyRight) <> 1 Then
+                If GetAsyncKeyState(Playership._KeyRight) <> 0 Then
                     Playership.Direction_Change(Asteroids_Net.Ship.TurnChange.Right, _ShipTurnAmount)
                 End If
             End If
@@ -391,6 +391,8 @@ Public Class Game
     End Sub
     Public Sub Dispose()
         _timer.Dispose()
+        _PenBorder.Dispose()
+        _BrushFill.Dispose()
         _Saucers.Clear()
         _PlayerShipsDead.Clear()
         _Asteroids.Clear()

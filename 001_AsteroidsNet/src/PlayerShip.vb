@@ -192,7 +192,8 @@ Public Class PlayerShip
     Public Overrides Function Fire() As Boolean
         ' The shoot sound plays only for a shot actually fired, and only when "ShotDelay" is above
         ' 10. That setting must parse as an Integer.
-        If MyBase.Fire AndAlso CInt(System.Configuration.ConfigurationSettings.AppSettings("ShotDelay")) > 10 Then
+        Fire = MyBase.Fire
+        If Fire AndAlso CInt(System.Configuration.ConfigurationSettings.AppSettings("ShotDelay")) > 10 Then
             Sound.PlayWaveResource(("Player_Shoot.WAV"))
         End If
     End Function

@@ -102,7 +102,8 @@ Public Class Saucer
         End Get
     End Property
     Public Overrides Function Fire() As Boolean
-        If MyBase.Fire Then Sound.PlayWaveResource("Saucer_Shot.WAV")
+        Fire = MyBase.Fire
+        If Fire Then Sound.PlayWaveResource("Saucer_Shot.WAV")
     End Function
     ''' <summary>
     ''' Change everything that normaly happens when and object is hit
@@ -127,10 +128,10 @@ Public Class Saucer
         ' Saucer minus target, so the raw angle points away from the target.
         Dim LengthX As Integer = Me.Position.X - Me._ObjectToChase.Position.X
         Dim LengthY As Integer = Me.Position.Y - Me._ObjectToChase.Position.Y
-        ' In the same column the previous direction is kept. LengthY of 0 gives an infinite
-        ' Double, and Atan of that is plus or minus pi/2, so no exception.
-        If Not LengthX = 0 Then
-            If LengthY > 0 Then
+        ' Only on the target itself is the previous direction kept. LengthY of 0 gives an
+        ' infinite Double, and Atan of that plus pi points along the row toward the target.
+        If Not (LengthX = 0 AndAlso LengthY = 0) Then
+            If LengthY >= 0 Then
                 ' Adding pi turns the angle toward the target when the saucer is below it.
                 Me.DirectionRadians = Math.Atan(LengthX / LengthY) + Math.PI
 

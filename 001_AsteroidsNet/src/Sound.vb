@@ -19,6 +19,9 @@ Public Class Sound
     Public Const SND_FILENAME As Integer = &H20000
     Public Const SND_RESOURCE As Integer = &H40004
 
+    ' The wave image that is playing now
+    Private Shared _Playing As Runtime.InteropServices.GCHandle
+
     ' Sound player
     <System.Runtime.InteropServices.DllImport("winmm.dll", _
        EntryPoint:="PlaySound", CharSet:=Runtime.InteropServices.CharSet.Auto, _
@@ -50,8 +53,11 @@ Public Class Sound
             Dim SoundAsBytes(CInt(streamFromResource.Length)) As Byte
             streamFromResource.Read(SoundAsBytes, 0, CInt(streamFromResource.Length))
             ' SND_MEMORY + SND_ASYNC (&H5) plays the bytes as a wave image and returns before
-            ' playback ends.
+            ' playback ends, so they stay pinned until the next sound replaces this one.
+            Dim Pinned As Runtime.InteropServices.GCHandle = Runtime.InteropServices.GCHandle.Alloc(SoundAsBytes, Runtime.InteropServices.GCHandleType.Pinned)
             PlaySound(SoundAsBytes, Nothing, SND_MEMORY + SND_ASYNC)
+            If _Playing.IsAllocated Then _Playing.Free()
+            _Playing = Pinned
         End If
     End Sub
 End Class

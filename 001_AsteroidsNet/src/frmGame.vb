@@ -123,6 +123,10 @@ Public Class frmGame
         AddHandler _game.GameOver, AddressOf Me.GameOver
         AddHandler _game.ScoreChange, AddressOf Me.SetScore
         Dim PlayerCount As Integer = CInt(_Settings.NumericUpDown1.Value)
+        ' Only the labels of this game's players are shown.
+        objlblScore2.Visible = False
+        objlblScore3.Visible = False
+        objlblScore4.Visible = False
         ' Player numbers here start at 1. Each player's five buttons map in order to Forward,
         ' Reverse, Left, Right and Fire.
         If PlayerCount > 0 Then

@@ -34,6 +34,7 @@ Public Class ucSettings
         Dim kc As New KeyChooser
         ' The integer value of the dialog result is taken as the key code.
         Dim keycode As Integer = kc.ShowDialog
+        kc.Dispose()
         CType(sender, Button).Text = CType(keycode, Keys).ToString
         ' Tag carries the code that WriteToRegistry saves. Text is only the caption.
         CType(sender, Button).Tag = keycode

@@ -43,7 +43,7 @@ Public Class GameTests
         Ship.Shots.Clear()
         For Shot As Integer = 1 To 6
             Ship.TicksSinceLastShot = 20
-            Ship.Fire()
+            Assert.Equal(Shot <= 5, Ship.Fire())
         Next
         Assert.Equal(5, Ship.Shots.Count)
     End Sub
@@ -117,6 +117,33 @@ Public Class GameTests
         Tick(Game)
         Assert.Equal(0, Saucer.Energi)
         Assert.False(Saucers.Contains(Saucer))
+    End Sub
+
+    <Fact>
+    Public Sub ASaucerInTheRowOrColumnOfItsShipHeadsForIt()
+        Dim Ship As PlayerShip = Ships(NewGame(1, 1))(0)
+        Dim Saucer As New Saucer(New Size(80, 20), Ship, 4, Area, New TypedCollections.InterfaceCollections.iDrawableCollection, New iMovableCollection, 3)
+        Saucer.MaxVelocity = 4
+        Saucer.Position = New Point(600, Ship.Position.Y)
+        For Moves As Integer = 1 To 5
+            Saucer.Move()
+        Next
+        Assert.True(Saucer.Position.X < 600)
+        Saucer.Position = New Point(Ship.Position.X, 500)
+        Saucer.Move()
+        Assert.True(Saucer.Position.Y < 500)
+    End Sub
+
+    <Fact>
+    Public Sub ARockSplitOnAShipMovesItsPiecesClearAndStaysWhereItWas()
+        Dim Game As Game = NewGame(1, 1)
+        Dim Rock As Asteroid = OnlyRock(Game, 3, New Point(400, 300))
+        Ships(Game)(0).Position = New Point(410, 310)
+        For Each Piece As Asteroid In {Rock.NewAsteroid1(Ships(Game)), Rock.NewAsteroid2(Ships(Game))}
+            Assert.NotNull(Piece)
+            Assert.False(InvaderMovingObject.Collide(Ships(Game)(0), Piece))
+        Next
+        Assert.Equal(New Point(400, 300), Rock.Position)
     End Sub
 
     <Fact>

@@ -106,12 +106,12 @@ Partial Public Class Asteroid
                 'Check is safe Spawn
                 For Each Ship As PlayerShip In PlayerShips
                     If Collide(Ship, Asteroid) Then
-                        Me.Move()
-                        Me.Move()
-                        Me.Move()
-                        Me.Move()
-                        Me.Move()
-                        Me.Move()
+                        Asteroid.Move()
+                        Asteroid.Move()
+                        Asteroid.Move()
+                        Asteroid.Move()
+                        Asteroid.Move()
+                        Asteroid.Move()
                         fine = True
                     End If
                 Next
@@ -133,12 +133,12 @@ Partial Public Class Asteroid
                 'Check is safe Spawn
                 For Each Ship As PlayerShip In PlayerShips
                     If Collide(Ship, Asteroid) Then
-                        Me.Move()
-                        Me.Move()
-                        Me.Move()
-                        Me.Move()
-                        Me.Move()
-                        Me.Move()
+                        Asteroid.Move()
+                        Asteroid.Move()
+                        Asteroid.Move()
+                        Asteroid.Move()
+                        Asteroid.Move()
+                        Asteroid.Move()
                         fine = True
                     End If
                 Next

@@ -214,10 +214,12 @@ Public Class Game
 
         Call CollisionCheck()
 
-        ' Erase the old shape before drawing the new one, so the background fill cannot cover the
-        ' fresh image.
+        ' Every old shape is erased before any new one is drawn, so no erase, widened as it is,
+        ' covers a fresh image.
         For Each Drawable In _Drawables
             PreDraw(Drawable)
+        Next
+        For Each Drawable In _Drawables
             Draw(Drawable)
         Next
 
@@ -498,6 +500,8 @@ Public Class Game
 #Region "Dispose"
     Public Sub Dispose()
         timer.Dispose()
+        _PenBorder.Dispose()
+        _BrushFill.Dispose()
         _Saucers.Clear()
         _PlayerShipsDead.Clear()
         _Asteroids.Clear()

@@ -96,11 +96,11 @@ Public Class Saucer
         Dim near As Integer = Me.Position.Y - _ObjectToChase.Position.Y
 
 
-        ' When the two are horizontally aligned, the heading is kept. Integer / gives a Double, so
-        ' near = 0 yields ±infinity and Atan returns ±π/2 instead of failing. Adding π covers the
-        ' half that Atan cannot reach.
-        If opp <> 0 Then
-            If near > 0 Then
+        ' Only on the target itself is the heading kept. Integer / gives a Double, so near = 0
+        ' yields ±infinity and Atan returns ±π/2 instead of failing. Adding π covers the half that
+        ' Atan cannot reach, and turns a ±π/2 toward the target.
+        If opp <> 0 OrElse near <> 0 Then
+            If near >= 0 Then
                 Me.DirectionRadians = Math.Atan(opp / near) + Math.PI
 
             Else

@@ -94,7 +94,8 @@ Partial Public Class TopScore
                 If MyNum > 10 Then Exit While
                 MyResult(MyNum, 0) = MyNum
                 MyResult(MyNum, 1) = MyWho
-                MyResult(MyNum, 2) = MyScore
+                ' The score is kept as written, so a blank row stays blank.
+                MyResult(MyNum, 2) = retorna_substring(MyString, ";", 3)
             End While
             Leitor.Close()
         End If
@@ -221,7 +222,8 @@ Partial Public Class TopScore
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
 
         'Actualiza o score para a forma
-        MyResult(NewPos.Text, 1) = TextBox1.Text
+        ' A ";" would split the saved line, so it is written as ",".
+        MyResult(NewPos.Text, 1) = Replace(TextBox1.Text, ";", ",")
         Nome_1.Text = MyResult(1, 1) : Score_1.Text = MyResult(1, 2)
         Nome_2.Text = MyResult(2, 1) : Score_2.Text = MyResult(2, 2)
         Nome_3.Text = MyResult(3, 1) : Score_3.Text = MyResult(3, 2)

@@ -182,13 +182,12 @@ Namespace Invader.TypedCollections.ObjectCollections
 		End Function
 
 		''' <summary>
-		''' There are no presence checks here. A saucer missing from its own list makes RemoveAt(-1)
-		''' throw after the shared lists have already been changed.
+		''' Each list is checked on its own, so removing a saucer that is absent does nothing.
 		''' </summary>
 		Public Sub Remove(ByVal Saucer As Saucer)
-			If _HasDrawCol = True Then _iDrawableCollection.RemoveAt(_iDrawableCollection.IndexOf(Saucer))
-			If _HasMoveCol = True Then _iMovableCollection.RemoveAt(_iMovableCollection.IndexOf(Saucer))
-			RemoveAt(IndexOf(Saucer))
+			If _HasDrawCol = True AndAlso _iDrawableCollection.Contains(Saucer) Then _iDrawableCollection.RemoveAt(_iDrawableCollection.IndexOf(Saucer))
+			If _HasMoveCol = True AndAlso _iMovableCollection.Contains(Saucer) Then _iMovableCollection.RemoveAt(_iMovableCollection.IndexOf(Saucer))
+			If Contains(Saucer) Then RemoveAt(IndexOf(Saucer))
 		End Sub
 
 		Public Sub Sort()
