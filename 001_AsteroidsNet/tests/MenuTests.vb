@@ -66,6 +66,25 @@ Public Class MenuTests
     End Sub
 
     <Fact>
+    Public Sub ExitAnsweredNoKeepsTheWindowAndItsMenuWorking()
+        Using Form As New frmGame()
+            Form.Show()
+            Dim Menu As ucMainMenu = Panel(Of ucMainMenu)(Form)
+            Dim Answer As New Timer With {.Interval = 100}
+            AddHandler Answer.Tick, Sub()
+                                        Dim Box As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(Open) Open.Modal)
+                                        If Box IsNot Nothing Then Answer.Stop() : Box.DialogResult = DialogResult.No
+                                    End Sub
+            Answer.Start()
+            Click(Menu, "btnExit")
+            Assert.False(Answer.Enabled)
+            Assert.False(Menu.IsDisposed)
+            Click(Menu, "btnSettings")
+            Assert.True(Panel(Of ucSettings)(Form).Visible)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub LosingEveryLifeShowsTheTableHoldingTheScore()
         Dim ScoreFile As String = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(Invader.TopScore).Assembly.Location), "Score.dat")
         IO.File.Delete(ScoreFile)
