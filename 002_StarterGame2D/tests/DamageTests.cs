@@ -89,6 +89,11 @@ namespace StarterGame2D.Tests
 
             health.DoDamage(200);
             Assert.False(hero.MarkForDelete);
+
+            Scene.Make("playerTemplate", 6, null, new gp_TakesDamage { HitPoints = 10, ThePlayer = true });
+            T2DSceneObject player = GameDriver.Spawn("playerTemplate", 0, 40);      // a player cloned from its template is kept too
+            player.Components.FindComponent<gp_TakesDamage>().DoDamage(10);
+            Assert.False(player.MarkForDelete);
         }
 
         [Fact]

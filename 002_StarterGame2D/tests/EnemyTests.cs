@@ -32,6 +32,8 @@ namespace StarterGame2D.Tests
             T2DSceneObject arc = Ship(-60, 0, 0, new ai_ArcForward { RotateSpeed = 90, Speed = 10 });
             T2DSceneObject loops = Ship(60, 0, 0, new ai_Loops { StepOneTime = 0.5f, StepOneAngle = 90, StepTwoTime = 1.5f, RotateSpeed = 180, Speed = 10 });
             T2DSceneObject towards = Ship(50, 50, 0, new ai_MoveTowards { Target = hero, Speed = 10, Enable = true });
+            T2DSceneObject disabled = Ship(-30, 60, 0, new ai_ArcForward { RotateSpeed = 90, Speed = 10, Enable = false },
+                new ai_MoveTowards { Target = hero, Speed = 10, Enable = false }, new ai_FaceObject { Target = hero, RotateSpeed = 90, Enable = false });
             T2DSceneObject face = Ship(0, -30, 90, new ai_FaceObject { Target = hero, RotateSpeed = 90, Enable = true });
             T2DSceneObject wave = Ship(-64, 30, 0, new ai_WaveMotion { Speed = 10, Frequency = 1, Left2Right = true });
             TorqueUtil.Random = new GameDriver.Rolls { Fraction = 0.25 };
@@ -52,6 +54,8 @@ namespace StarterGame2D.Tests
             Near(-60 + 20 / MathHelper.Pi, -20 / MathHelper.Pi, arc);      // a quarter circle of length 10
             Assert.InRange(loops.Rotation, 179, 181);
             Near(50 - 10 / (float)Math.Sqrt(2), 50 - 10 / (float)Math.Sqrt(2), towards);
+            Near(-30, 60, disabled);                                        // disabled, none of them moves or turns it
+            Assert.Equal(0, disabled.Rotation);
             Assert.InRange(face.Rotation, 179, 181);
             Assert.Equal(-54, wave.Position.X, 0.5);                      // along X at Speed, down the sine's first rise
             Assert.InRange(wave.Position.Y, 31, 35);

@@ -58,11 +58,15 @@ namespace StarterGame2D.Tests
         {
             GameDriver game = GameDriver.QuietSpace();
             T2DSceneObject flash = Scene.Register(Scene.Make(null, 1, null, new gp_FadeAway { FadeSeconds = 2 }, new FrameRateComponent()));
+            T2DSceneObject unset = Scene.Register(Scene.Make(null, 1, null, new gp_FadeAway()));   // its default: 5 seconds
             game.Seconds(1.95);
             Assert.True(flash.IsRegistered);
             Assert.Equal(60, Game.Instance.FrameRate);
             game.Seconds(0.1);
             Assert.False(flash.IsRegistered);
+            Assert.True(unset.IsRegistered);
+            game.Seconds(3);
+            Assert.False(unset.IsRegistered);
         }
 
         [Fact]

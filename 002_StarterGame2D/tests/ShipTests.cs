@@ -37,6 +37,8 @@ namespace StarterGame2D.Tests
             // Released, the gun stops; the shot dies where the camera's view ends.
             game.Seconds(0.5);
             Assert.Empty(Shots());
+            game.Hold(Pad.RightThumbLeft, 0.05);
+            Assert.Equal(270, gun.Rotation);
         }
     
         [Fact]

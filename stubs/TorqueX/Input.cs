@@ -13,6 +13,8 @@ namespace GarageGames.Torque.Sim
     {
         Pri_Y_Axis,
         Neg_Y_Axix,
+        Pri_X_Axis,
+        Neg_X_Axis,
     }
 
     public class InputMap
@@ -58,7 +60,9 @@ namespace GarageGames.Torque.Sim
                 return;
             if (binding.IsMove)
             {
-                if (Player != null)
+                if (Player != null && (binding.MoveType == MoveMapTypes.Pri_X_Axis || binding.MoveType == MoveMapTypes.Neg_X_Axis))
+                    Player.Move.Sticks[binding.Stick].X = binding.MoveType == MoveMapTypes.Pri_X_Axis ? value : -value;
+                else if (Player != null)
                     Player.Move.Sticks[binding.Stick].Y = binding.MoveType == MoveMapTypes.Pri_Y_Axis ? value : -value;
             }
             else if (make && binding.Make != null)

@@ -125,23 +125,6 @@ namespace GarageGames.Torque.Sim
                 }
             }
         }
-
-        /// <summary>
-        /// The maps bind the sticks' Y axes to the move; X comes from the same pad's sticks, left
-        /// -1 and right +1, while the player's map is the live one.
-        /// </summary>
-        internal void ReadStickX(XGamePadDevice pad)
-        {
-            if (InputMap == null || InputManager.Instance.ActiveMap != InputMap)
-                return;
-            Move.Sticks[0].X = Axis(pad, XGamePadDevice.GamePadObjects.LeftThumbLeft, XGamePadDevice.GamePadObjects.LeftThumbRight);
-            Move.Sticks[1].X = Axis(pad, XGamePadDevice.GamePadObjects.RightThumbLeft, XGamePadDevice.GamePadObjects.RightThumbRight);
-        }
-
-        static float Axis(XGamePadDevice pad, XGamePadDevice.GamePadObjects negative, XGamePadDevice.GamePadObjects positive)
-        {
-            return (pad.IsButtonDown(positive) ? 1f : 0f) - (pad.IsButtonDown(negative) ? 1f : 0f);
-        }
     }
 
     public class PlayerManager
@@ -160,10 +143,7 @@ namespace GarageGames.Torque.Sim
         {
             for (int i = 0; i < _players.Length; i++)
                 if (_players[i].ControlObject == obj)
-                {
-                    _players[i].ReadStickX(InputManager.Instance.GamePad(i));
                     return _players[i].Move;
-                }
             return null;
         }
     }

@@ -121,10 +121,10 @@ namespace StarterGame2D
                 }
             }
 
-            if (_sceneObject.Position != _moveTo)
+            if (Vector2.Distance(_sceneObject.Position, _moveTo) > _speed * dt)
             {
                 // Velocity is set toward the target every tick instead of moving by a fixed step.
-                // The else branch runs only when the position equals the target exactly.
+                // The else branch runs once the target is within one tick's step, and snaps to it.
                 _sceneObject.Physics.Velocity = T2DVectorUtil.VelocityFromTarget(_sceneObject.Position, _moveTo, _speed);
             }
             else

@@ -161,9 +161,9 @@ namespace StarterGame2D
 				}
 			}
 
-			// Exact vector equality is only reached by an entry step setting Position directly;
-			// otherwise the velocity is recomputed every tick toward _moveTo.
-			if(_sceneObject.Position != _moveTo)
+			// Once _moveTo is within one tick's step the boss snaps to it; otherwise the velocity
+			// is recomputed every tick toward _moveTo.
+			if(Vector2.Distance(_sceneObject.Position,_moveTo) > _speed * dt)
 			{
 				_sceneObject.Physics.Velocity = 
 					T2DVectorUtil.VelocityFromTarget(_sceneObject.Position,_moveTo,_speed);

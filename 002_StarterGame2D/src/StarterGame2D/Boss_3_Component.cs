@@ -103,8 +103,8 @@ namespace StarterGame2D
             }
 
             // Velocity is recomputed toward _moveTo every tick; the else branch only runs once the
-            // position equals the target exactly.
-            if (_sceneObject.Position != _moveTo)
+            // target is within one tick's step, and snaps to it.
+            if (Vector2.Distance(_sceneObject.Position, _moveTo) > _speed * dt)
             {
                 _sceneObject.Physics.Velocity = T2DVectorUtil.VelocityFromTarget(_sceneObject.Position, _moveTo, _speed);
             }

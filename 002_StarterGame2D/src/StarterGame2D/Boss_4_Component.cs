@@ -103,9 +103,9 @@ namespace StarterGame2D
                     _sceneObject.Rotation += Ammount;
                 }
             }
-            //if the scene objects position is NOT the boss_4_class position
+            //if the scene objects position is farther than a tick's step from the boss_4_class position
             //then move
-            if (_sceneObject.Position != _moveTo)
+            if (Vector2.Distance(_sceneObject.Position, _moveTo) > _speed * dt)
             {
                 _sceneObject.Physics.Velocity = T2DVectorUtil.VelocityFromTarget(_sceneObject.Position, _moveTo, _speed);
             }

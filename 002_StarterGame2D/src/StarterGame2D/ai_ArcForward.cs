@@ -80,11 +80,12 @@ namespace StarterGame2D
 
         /// <summary>
         /// Rotation is in degrees; with RotateSpeed 90 and Speed 50 the object turns a quarter
-        /// circle each second at 50 units per second. Enable is not read here, so the arc runs
-        /// whenever the tick callback is registered.
+        /// circle each second at 50 units per second. While Enable is false the owner is left
+        /// as it is.
         /// </summary>
         public virtual void ProcessTick(Move move, float dt)
         {
+            if (!_enable) return;
             _sceneObject.Rotation += _rotateSpeed * dt;
             _sceneObject.Physics.Velocity = T2DVectorUtil.VectorFromAngle(_sceneObject.Rotation) * _speed;
         }

@@ -7,8 +7,7 @@ using GarageGames.Torque.XNA;
 
 namespace StarterGame2D {
     /// <summary>
-    /// Turns the owner toward a target at a fixed rate each tick. Enable is stored and copied but
-    /// not read in the tick.
+    /// Turns the owner toward a target at a fixed rate each tick while Enable is true.
     /// </summary>
     [TorqueXmlSchemaType()]
     public class ai_FaceObject : TorqueComponent, ITickObject {
@@ -63,6 +62,7 @@ namespace StarterGame2D {
         
 
         public virtual void ProcessTick(Move move, float dt) {
+            if ( !_enable ) return;
             // Target is read without a null check, so it must be set before the first tick.
             float ang = T2DVectorUtil.AngleFromTarget(_sceneObject.Position, _target.Position);
             // The offset is added to the current rotation, so a sprite drawn facing a different

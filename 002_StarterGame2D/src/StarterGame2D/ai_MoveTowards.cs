@@ -56,6 +56,7 @@ namespace StarterGame2D
 
         public virtual void ProcessTick(Move move, float dt)
         {
+            if (!_enable) return;
             // Target must be set before the first tick. Velocity is replaced, not added to, so
             // other velocity changes are overwritten each tick.
             _sceneObject.Physics.Velocity = T2DVectorUtil.VelocityFromTarget(_sceneObject.Position, _target.Position, _speed);

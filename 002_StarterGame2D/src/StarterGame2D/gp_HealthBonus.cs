@@ -19,7 +19,7 @@ namespace StarterGame2D
         private int _hitPoints;
         private T2DSceneObject _collisionEffect;
         private GameJunkCompnent.GameSounds _fireSound;
-        private int _fadeSeconds;
+        private int _fadeSeconds = 5;
         private float _currentTime;
         #endregion Private Members
 

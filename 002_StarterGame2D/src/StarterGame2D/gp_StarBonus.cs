@@ -63,7 +63,7 @@ namespace StarterGame2D
             set { _starColor = value; }
         }
 
-        private int _fadeSeconds;
+        private int _fadeSeconds = 5;
         /// <summary>
         /// Lifetime in seconds. A value of 3 or less makes the star blink from its very first tick.
         /// </summary>

@@ -81,7 +81,7 @@ namespace StarterGame2D
         }
 
 
-        private int _fadeSeconds;
+        private int _fadeSeconds = 5;
         /// <summary>
         /// Time in seconds to fade away anyway
         /// </summary>

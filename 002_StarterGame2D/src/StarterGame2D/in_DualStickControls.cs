@@ -191,8 +191,10 @@ namespace StarterGame2D
                 // it.
                 InputManager.Instance.SetVibration(Game.Instance.Player1ControllerIndex, _padRumble, _padRumble/2);
                 // Fades by 0.04 each tick and stops at 0. A rumble of 1 lasts 25 ticks, and once
-                // it reaches 0 the pad is not set again until Rumble is raised.
+                // it reaches 0 the pad is stopped and not set again until Rumble is raised.
                 _padRumble = MathHelper.Max(_padRumble - 0.04f, 0);
+                if (_padRumble == 0)
+                    InputManager.Instance.SetVibration(Game.Instance.Player1ControllerIndex, 0, 0);
             }
 
             // Movement and firing only happen while the ship is visible; at other times the gun is
@@ -312,17 +314,28 @@ namespace StarterGame2D
             int deviceId = InputManager.Instance.FindDevice("gamepad"+_player);
             int keyboardId = InputManager.Instance.FindDevice("keyboard");
 
-            // Without a pad, the new map stays empty but is still set up, so any earlier bindings
-            // for this player are replaced.
+            // The keyboard's movement keys steer like the left stick. Without a pad, the new map
+            // still replaces any earlier bindings for this player.
+            if (keyboardId >= 0)
+            {
+                playerInputMap.BindMove(keyboardId, (int)_kbControlForward, MoveMapTypes.Pri_Y_Axis, 0);
+                playerInputMap.BindMove(keyboardId, (int)_kbControlBack, MoveMapTypes.Neg_Y_Axix, 0);
+                playerInputMap.BindMove(keyboardId, (int)_kbControlRight, MoveMapTypes.Pri_X_Axis, 0);
+                playerInputMap.BindMove(keyboardId, (int)_kbControlLeft, MoveMapTypes.Neg_X_Axis, 0);
+            }
             if (deviceId >= 0)
             {
                 //Forward / Backward - use think stick for some reason.
                 playerInputMap.BindMove(deviceId, (int)Buttons.LeftThumbstickUp, MoveMapTypes.Pri_Y_Axis, 0);
                 playerInputMap.BindMove(deviceId, (int)Buttons.LeftThumbstickDown, MoveMapTypes.Neg_Y_Axix, 0);
+                playerInputMap.BindMove(deviceId, (int)Buttons.LeftThumbstickRight, MoveMapTypes.Pri_X_Axis, 0);
+                playerInputMap.BindMove(deviceId, (int)Buttons.LeftThumbstickLeft, MoveMapTypes.Neg_X_Axis, 0);
 
                 //Aiming stuff - use the right thumb stick
                 playerInputMap.BindMove(deviceId, (int)Buttons.RightThumbstickUp, MoveMapTypes.Pri_Y_Axis, 1);
                 playerInputMap.BindMove(deviceId, (int)Buttons.RightThumbstickDown, MoveMapTypes.Neg_Y_Axix, 1);
+                playerInputMap.BindMove(deviceId, (int)Buttons.RightThumbstickRight, MoveMapTypes.Pri_X_Axis, 1);
+                playerInputMap.BindMove(deviceId, (int)Buttons.RightThumbstickLeft, MoveMapTypes.Neg_X_Axis, 1);
                 
                 playerInputMap.BindCommand(deviceId, (int)Buttons.Start, _pauseMenu, null); //Pause button
                 

@@ -170,6 +170,8 @@ namespace StarterGame2D
             // registered.
             _sceneObject = owner as T2DSceneObject;
 
+            ProcessList.Instance.AddTickCallback(Owner, this);
+
             return true;
         }
 

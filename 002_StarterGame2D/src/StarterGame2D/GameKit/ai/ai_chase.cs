@@ -155,7 +155,9 @@ namespace StarterGame2D.GameKit.ai
          // curves in.
          _sceneObject.Physics.Velocity = T2DVectorUtil.VectorFromAngle(_sceneObject.Rotation) * _speed;
 
-         _currentTime = _currentTime + dt;
+         // With OnCamera set, the fire clock runs only while the chaser is on screen.
+         if (!_camera || _onCamera())
+            _currentTime = _currentTime + dt;
          if (_currentTime > _fireTime)
          {
             _fire();

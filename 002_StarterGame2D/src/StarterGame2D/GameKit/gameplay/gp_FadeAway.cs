@@ -17,7 +17,7 @@ namespace StarterGame2D.GameKit.gameplay{
             get { return Owner as T2DSceneObject; }
         }
 
-        private int _fadeSeconds;
+        private int _fadeSeconds = 5;
         /// <summary>
         /// Time in seconds to fade away anyway
         /// </summary>
