@@ -15,6 +15,10 @@ namespace StarterGame2D
       {
          get { return Owner as T2DSceneObject; }
       }
+
+      // Kept so that unregistering takes the view and its camera away again.
+      T2DSceneCamera _miniCamara;
+      GUISceneview _view;
       public override void CopyTo(TorqueComponent obj)
       {
          base.CopyTo(obj);
@@ -37,6 +41,7 @@ namespace StarterGame2D
          miniCamara.Extent = new Vector2(1250f, 1250f);
 
          TorqueObjectDatabase.Instance.Register(miniCamara);
+         _miniCamara = miniCamara;
 
          GUIStyle style = new GUIStyle();
          GUISceneview view = new GUISceneview();
@@ -44,8 +49,8 @@ namespace StarterGame2D
          view.Camera = miniCamara;
          view.RenderMask = mask;
          view.Visible = true;
-         // The view is kept in no field. Its place in the canvas folder is the only hold on it.
          view.Folder = GUICanvas.Instance.Folder;
+         _view = view;
          view.Size = new Vector2(200, 200);
 
          // At x 824 with width 200, the view's right edge sits at 1024.
@@ -56,6 +61,8 @@ namespace StarterGame2D
 
       protected override void _OnUnregister()
       {
+         _view.Folder = null;
+         TorqueObjectDatabase.Instance.Unregister(_miniCamara);
          base._OnUnregister();
       }
 
