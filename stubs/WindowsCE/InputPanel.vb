@@ -3,6 +3,7 @@
 ' Enabled flag.
 Namespace Microsoft.WindowsCE.Forms
     Public Class InputPanel
+        Inherits System.ComponentModel.Component
         Private _Enabled As Boolean
         Public Property Enabled() As Boolean
             Get

@@ -4,6 +4,7 @@ Partial Class TopScore
 
     'Form overrides dispose to clean up the component list.
     Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then InputPanel1.Dispose()
         MyBase.Dispose(disposing)
     End Sub
 
