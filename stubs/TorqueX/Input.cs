@@ -60,9 +60,11 @@ namespace GarageGames.Torque.Sim
                 return;
             if (binding.IsMove)
             {
-                if (Player != null && (binding.MoveType == MoveMapTypes.Pri_X_Axis || binding.MoveType == MoveMapTypes.Neg_X_Axis))
+                if (Player == null)
+                    return;
+                if (binding.MoveType == MoveMapTypes.Pri_X_Axis || binding.MoveType == MoveMapTypes.Neg_X_Axis)
                     Player.Move.Sticks[binding.Stick].X = binding.MoveType == MoveMapTypes.Pri_X_Axis ? value : -value;
-                else if (Player != null)
+                else
                     Player.Move.Sticks[binding.Stick].Y = binding.MoveType == MoveMapTypes.Pri_Y_Axis ? value : -value;
             }
             else if (make && binding.Make != null)
