@@ -312,10 +312,10 @@ Public Class Game
                 PlayerShip.DirectionRadians = 0.0
             Case 2
                 PlayerShip.Position = New Drawing.Point(20, _GameArea.Height - 20 - PlayerShip.Size.Height)
-                PlayerShip.DirectionRadians = 3.14159265358979D
+                PlayerShip.DirectionRadians = Math.PI
             Case 3
                 PlayerShip.Position = New Drawing.Point(_GameArea.Width - 20 - PlayerShip.Size.Height, _GameArea.Height - 20 - PlayerShip.Size.Height)
-                PlayerShip.DirectionRadians = 3.14159265358979D
+                PlayerShip.DirectionRadians = Math.PI
         End Select
     End Sub
     Private Sub CrashAsteroid(ByVal AsteroidToDivide As Asteroid, ByVal DamageInflictedBy As Asteroids_Net.Interfaces.iMovable)

@@ -112,14 +112,14 @@ Public MustInherit Class ShootingShip
 #End Region
 
 #Region "Contructor"
-        Public Sub New(ByVal ShootingShip As ShootingShip, ByVal GameArea As Size, ByVal position As Point, ByVal ShotVelocity As Decimal, ByVal direction As Decimal, ByVal BGColor As Color, _
+        Public Sub New(ByVal ShootingShip As ShootingShip, ByVal GameArea As Size, ByVal position As Point, ByVal ShotVelocity As Decimal, ByVal direction As Decimal, ByVal ShotColor As Color, _
                        ByVal Size As Size)
 
             MyBase.New(position, Size, GameArea)
             ' Must come before Velocity is set. -1 removes the clamp so the shot keeps the full
             ' requested speed.
             Me.MaxVelocity = -1
-            Me.Color = BGColor
+            Me.Color = ShotColor
             Me.Velocity = ShotVelocity
             Me.DirectionRadians = direction
             _ShootingShip = ShootingShip
