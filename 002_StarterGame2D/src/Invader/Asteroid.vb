@@ -97,11 +97,11 @@ Partial Public Class Asteroid
 
             Asteroid.Position = Me.Position
 
-            Dim fine As Boolean
-            fine = True
+            Dim PlayerCollision As Boolean
+            PlayerCollision = True
             Const maxcounter As Integer = 15
             For a As Integer = 0 To maxcounter
-                fine = False
+                PlayerCollision = False
 
                 'Check is safe Spawn
                 For Each Ship As PlayerShip In PlayerShips
@@ -112,11 +112,11 @@ Partial Public Class Asteroid
                         Asteroid.Move()
                         Asteroid.Move()
                         Asteroid.Move()
-                        fine = True
+                        PlayerCollision = True
                     End If
                 Next
             Next
-            If fine Then Return Nothing Else Return Asteroid
+            If PlayerCollision Then Return Nothing Else Return Asteroid
         End Get
     End Property
     Public ReadOnly Property NewAsteroid2(ByVal PlayerShips As TypedCollections.ObjectCollections.PlayerShipCollection) As Asteroid
@@ -124,12 +124,12 @@ Partial Public Class Asteroid
             ' The mirror of NewAsteroid1, heading pi/4 the other way.
             Dim Asteroid As New Asteroid(_StoneWeight - 1, GameArea, Me.DirectionRadians - (Math.PI / 4), _Image)
             Asteroid.Position = Me.Position
-            Dim fine As Boolean
-            fine = True
+            Dim PlayerCollision As Boolean
+            PlayerCollision = True
 
             Const maxcounter As Integer = 15
             For a As Integer = 0 To maxcounter
-                fine = False
+                PlayerCollision = False
                 'Check is safe Spawn
                 For Each Ship As PlayerShip In PlayerShips
                     If Collide(Ship, Asteroid) Then
@@ -139,11 +139,11 @@ Partial Public Class Asteroid
                         Asteroid.Move()
                         Asteroid.Move()
                         Asteroid.Move()
-                        fine = True
+                        PlayerCollision = True
                     End If
                 Next
             Next
-            If fine Then Return Nothing Else Return Asteroid
+            If PlayerCollision Then Return Nothing Else Return Asteroid
         End Get
     End Property
 #End Region

@@ -58,8 +58,8 @@ Partial Public Class TopScore
 
     Private Sub Valida_Score()
 
-        Dim MyBoolean As Boolean = False
-        Dim MyString As String
+        Dim NewScorePlaced As Boolean = False
+        Dim MyLine As String
         Dim MyWho As String
         Dim MyRank As Short
         Dim MyScore As Long
@@ -72,13 +72,13 @@ Partial Public Class TopScore
             ' Lines are taken in file order and are expected to be sorted best first. Row 0 of
             ' MyResult is never used, so ranks 1 to 10 index it directly.
             While Leitor.Peek >= 0
-                MyString = Leitor.ReadLine()
+                MyLine = Leitor.ReadLine()
                 MyNum = MyNum + 1
-                MyRank = retorna_substring(MyString, ";", 1)
-                MyWho = retorna_substring(MyString, ";", 2)
-                MyScore = Val(retorna_substring(MyString, ";", 3))
-                If NewScore.Text <> "" And Val(NewScore.Text) >= MyScore And MyBoolean = False Then
-                    MyBoolean = True
+                MyRank = retorna_substring(MyLine, ";", 1)
+                MyWho = retorna_substring(MyLine, ";", 2)
+                MyScore = Val(retorna_substring(MyLine, ";", 3))
+                If NewScore.Text <> "" And Val(NewScore.Text) >= MyScore And NewScorePlaced = False Then
+                    NewScorePlaced = True
                     ' Ties go above: the new score takes the first row whose stored score it
                     ' equals or beats. MyNum then steps past that row, so every later file entry
                     ' moves down one place.
@@ -95,20 +95,20 @@ Partial Public Class TopScore
                 MyResult(MyNum, 0) = MyNum
                 MyResult(MyNum, 1) = MyWho
                 ' The score is kept as written, so a blank row stays blank.
-                MyResult(MyNum, 2) = retorna_substring(MyString, ";", 3)
+                MyResult(MyNum, 2) = retorna_substring(MyLine, ";", 3)
             End While
             Leitor.Close()
         End If
         ' The table is not full and the score beat no one, so it goes in the next free row. With
         ' no file, MyNum is 0 and the score becomes rank 1. With no new score the table is only
         ' shown.
-        If NewScore.Text <> "" And MyNum < 10 And MyBoolean = False Then
+        If NewScore.Text <> "" And MyNum < 10 And NewScorePlaced = False Then
             MyNum = MyNum + 1
             MyResult(MyNum, 0) = MyNum
             MyResult(MyNum, 1) = ""
             MyResult(MyNum, 2) = NewScore.Text
             NewPos.Text = MyNum
-            MyBoolean = True
+            NewScorePlaced = True
         End If
         Nome_1.Text = MyResult(1, 1) : Score_1.Text = MyResult(1, 2)
         Nome_2.Text = MyResult(2, 1) : Score_2.Text = MyResult(2, 2)
@@ -122,7 +122,7 @@ Partial Public Class TopScore
         Nome_10.Text = MyResult(10, 1) : Score_10.Text = MyResult(10, 2)
 
         'Verifica se há alguém interessado em introduzir os seus dados
-        If MyBoolean = True Then
+        If NewScorePlaced = True Then
             ' This shows the name entry and the on-screen keyboard only when the score earned a
             ' row.
             Panel1.Visible = True
