@@ -64,14 +64,14 @@ namespace StarterGame2D
         private void SetupInputMap()
         {
             //Signal the on accept to the player 1 controller A and start buttons
-            InputMap.BindCommand(Game.Instance.Player1ControllerIndex, 1024/*'A'*/, null, On_Accept);
-            InputMap.BindCommand(Game.Instance.Player1ControllerIndex, 32/*'Start'*/, null, On_Accept);
+            InputMap.BindCommand(Game.Instance.Player1ControllerIndex, (int)XGamePadDevice.GamePadObjects.A, null, On_Accept);
+            InputMap.BindCommand(Game.Instance.Player1ControllerIndex, (int)XGamePadDevice.GamePadObjects.Start, null, On_Accept);
 
             //Signal the on accept to the keyboard we used for a, enter, and esc
             int keyboardDeviceIndex = InputManager.Instance.FindDevice("keyboard");
-            InputMap.BindCommand(keyboardDeviceIndex, 65/*'A'*/, null, On_Accept);
-            InputMap.BindCommand(keyboardDeviceIndex, 13/*'Enter'*/, null, On_Accept);
-            InputMap.BindCommand(keyboardDeviceIndex, 27/*'Esc'*/, null, On_Accept);
+            InputMap.BindCommand(keyboardDeviceIndex, (int)Microsoft.Xna.Framework.Input.Keys.A, null, On_Accept);
+            InputMap.BindCommand(keyboardDeviceIndex, (int)Microsoft.Xna.Framework.Input.Keys.Enter, null, On_Accept);
+            InputMap.BindCommand(keyboardDeviceIndex, (int)Microsoft.Xna.Framework.Input.Keys.Escape, null, On_Accept);
         }
 
         private void On_Accept()

@@ -129,8 +129,8 @@ namespace StarterGame2D
             // Layout of the table. The name, score, difficulty and rank columns are fixed offsets
             // from the row origin.
             Vector2 _textPos = new Vector2(170, 185);
-            Vector2 _nameOffset = new Vector2(270, 0);
-            Vector2 _scoreOffset = new Vector2(500, 0);
+            Vector2 _scoreOffset = new Vector2(270, 0);
+            Vector2 _difficultyOffset = new Vector2(500, 0);
             Vector2 _rankOffset = new Vector2(650, 0);
 
             // Runs before the loop, which reads hs_pos and HighScores to build the rows.
@@ -153,7 +153,7 @@ namespace StarterGame2D
                 GUIText _scores = new GUIText()
                 {
                     Style = (i == Game.Instance.hs_pos) ? styleAccentMediumRight : styleMainMediumRight,
-                    Position = _textPos + _nameOffset,
+                    Position = _textPos + _scoreOffset,
                     HorizSizing = HorizSizing.Left,
                     Size = new Vector2(175f, 35),
                     Visible = true,
@@ -164,7 +164,7 @@ namespace StarterGame2D
                 GUIText _difficulty = new GUIText()
                 {
                     Style = (i == Game.Instance.hs_pos) ? styleAccentMedium : styleMainMedium,
-                    Position = _textPos + _scoreOffset,
+                    Position = _textPos + _difficultyOffset,
                     HorizSizing = HorizSizing.Fixed,
                     Visible = true,
                     Folder = this

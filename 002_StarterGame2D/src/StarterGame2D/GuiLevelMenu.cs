@@ -56,17 +56,17 @@ namespace StarterGame2D
             btn.Visible = true;
             btn.Folder = this;
 
-            _playBut = new GUIBitmap();
-            _playBut.Style = bStyle;
-            _playBut.Bitmap = "data\\images\\gui\\easyLvl_hi";
-            _playBut.Position = btnPos;
-            _playBut.Size = btnSize;
-            _playBut.Visible = false;
-            _playBut.Folder = this;
+            _easyBut = new GUIBitmap();
+            _easyBut.Style = bStyle;
+            _easyBut.Bitmap = "data\\images\\gui\\easyLvl_hi";
+            _easyBut.Position = btnPos;
+            _easyBut.Size = btnSize;
+            _easyBut.Visible = false;
+            _easyBut.Folder = this;
             
             // _list and _actionList share one index, so the highlight drawn and the action run
             // always refer to the same row.
-            _list[index] = _playBut;
+            _list[index] = _easyBut;
             _actionList[index] = new _action(On_Option1_Select);
 
             btnPos.Y += option_offset;
@@ -83,15 +83,15 @@ namespace StarterGame2D
 
             // The normal row's highlight starts visible because _currentSelection starts at 1;
             // that field and this Visible flag must change together.
-            _scoreBut = new GUIBitmap();
-            _scoreBut.Style = bStyle;
-            _scoreBut.Bitmap = "data\\images\\gui\\normalLvl_hi";
-            _scoreBut.Size = btnSize;
-            _scoreBut.Position = btnPos;
-            _scoreBut.Visible = true;
-            _scoreBut.Folder = this;
+            _normalBut = new GUIBitmap();
+            _normalBut.Style = bStyle;
+            _normalBut.Bitmap = "data\\images\\gui\\normalLvl_hi";
+            _normalBut.Size = btnSize;
+            _normalBut.Position = btnPos;
+            _normalBut.Visible = true;
+            _normalBut.Folder = this;
             
-            _list[index] = _scoreBut;
+            _list[index] = _normalBut;
             _actionList[index] = new _action(On_Option2_Select);
 
             btnPos.Y += option_offset;
@@ -106,15 +106,15 @@ namespace StarterGame2D
             btn.Visible = true;
             btn.Folder = this;
 
-            _optionBut = new GUIBitmap();
-            _optionBut.Style = bStyle;
-            _optionBut.Bitmap = "data\\images\\gui\\hardLvl_hi";
-            _optionBut.Size = btnSize;
-            _optionBut.Position = btnPos;
-            _optionBut.Visible = false;
-            _optionBut.Folder = this;
+            _hardBut = new GUIBitmap();
+            _hardBut.Style = bStyle;
+            _hardBut.Bitmap = "data\\images\\gui\\hardLvl_hi";
+            _hardBut.Size = btnSize;
+            _hardBut.Position = btnPos;
+            _hardBut.Visible = false;
+            _hardBut.Folder = this;
 
-            _list[index] = _optionBut;
+            _list[index] = _hardBut;
             _actionList[index] = new _action(On_Option3_Select);
 
             // After the third row index is 3, the row count used for wrapping; the arrays hold 5,
@@ -151,9 +151,9 @@ namespace StarterGame2D
             // don't need to do anything
         }
 
-        private GUIBitmap _playBut;
-        private GUIBitmap _scoreBut;
-        private GUIBitmap _optionBut;
+        private GUIBitmap _easyBut;
+        private GUIBitmap _normalBut;
+        private GUIBitmap _hardBut;
         private GUIText _loadText;
 
         /// <summary>

@@ -205,10 +205,10 @@ namespace StarterGame2D
             InputManager.Instance.PopInputMap(PlayerManager.Instance.GetPlayer(Game.Instance.Player1ControllerIndex).InputMap);
 
             // Bind the accept action for the gamepad and the keyboard.
-            InputMap.BindCommand(Game.Instance.Player1ControllerIndex, 1024, null, On_Accept);
+            InputMap.BindCommand(Game.Instance.Player1ControllerIndex, (int)XGamePadDevice.GamePadObjects.A, null, On_Accept);
             // The accept command is bound twice, once per input code, so either one dismisses the
             // screen.
-            InputMap.BindCommand(Game.Instance.Player1ControllerIndex, 32, null, On_Accept);
+            InputMap.BindCommand(Game.Instance.Player1ControllerIndex, (int)XGamePadDevice.GamePadObjects.Start, null, On_Accept);
 
             InputManager.Instance.PushInputMap(InputMap);
         }
