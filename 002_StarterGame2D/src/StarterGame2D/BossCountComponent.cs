@@ -96,8 +96,8 @@ namespace StarterGame2D
         public override void CopyTo(TorqueComponent obj)
         {
             base.CopyTo(obj);
-            BossCountComponent us = obj as BossCountComponent;
-            us.HitCount = HitCount;
+            BossCountComponent copy = obj as BossCountComponent;
+            copy.HitCount = HitCount;
         }
 
         /// <summary>

@@ -182,13 +182,13 @@ namespace StarterGame2D
 		public override void CopyTo(TorqueComponent obj)
 		{
 			base.CopyTo(obj);
-			Boss_2_Component thisObj = obj as Boss_2_Component;
+			Boss_2_Component component = obj as Boss_2_Component;
 
-			thisObj.DestructionEffect					= DestructionEffect;
-			thisObj.Speed								= Speed;
-			thisObj.RotateSpeed							= RotateSpeed;
-			thisObj.DestructionSound					= DestructionSound;
-			thisObj.GunCount							= GunCount;
+			component.DestructionEffect					= DestructionEffect;
+			component.Speed								= Speed;
+			component.RotateSpeed						= RotateSpeed;
+			component.DestructionSound					= DestructionSound;
+			component.GunCount							= GunCount;
 		        
 		}
 
@@ -201,7 +201,7 @@ namespace StarterGame2D
 			_sceneObject = (T2DSceneObject)owner;
 
 			_fillList();
-			_countComp = _sceneObject.Components.FindComponent<BossCountComponent>() as BossCountComponent;
+			_countComp = _sceneObject.Components.FindComponent<BossCountComponent>();
 
 			ProcessList.Instance.AddTickCallback(Owner, this);
 			return true;

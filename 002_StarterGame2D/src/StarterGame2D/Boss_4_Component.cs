@@ -273,26 +273,26 @@ namespace StarterGame2D
         {
             // The mask is built as the OR of each type's bits, so an object matches if it has any
             // one of these types.
-            ulong m_missionImmuneToQuake = 0;
+            ulong mask = 0;
 
             TorqueObjectType torqueType = TorqueObjectDatabase.Instance.GetObjectType("nme");
-            m_missionImmuneToQuake |= torqueType.Bits;
+            mask |= torqueType.Bits;
 
             torqueType = TorqueObjectDatabase.Instance.GetObjectType("BonusPickup");
-            m_missionImmuneToQuake |= torqueType.Bits;
+            mask |= torqueType.Bits;
 
             torqueType = TorqueObjectDatabase.Instance.GetObjectType("nme_bullet");
-            m_missionImmuneToQuake |= torqueType.Bits;
+            mask |= torqueType.Bits;
 
             torqueType = TorqueObjectDatabase.Instance.GetObjectType("nme_spawner");
-            m_missionImmuneToQuake |= torqueType.Bits;
+            mask |= torqueType.Bits;
 
             // Objects are only marked for delete, not removed, so the list stays valid while it is
             // walked.
             List<T2DSceneObject> list = TorqueObjectDatabase.Instance.FindRegisteredObjects<T2DSceneObject>();
             for (int i = 0; i < list.Count; i++) 
             {
-                if ((list[i].ObjectType.Bits & m_missionImmuneToQuake) != 0) 
+                if ((list[i].ObjectType.Bits & mask) != 0) 
                 {
                     list[i].MarkForDelete = true;
                 }

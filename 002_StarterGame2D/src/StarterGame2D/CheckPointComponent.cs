@@ -19,11 +19,11 @@ namespace StarterGame2D
     class CheckPointComponent : DirectionalTriggerComponent
     {
         #region properties
-        private TorqueObjectType _player;
+        private TorqueObjectType _heroType;
         public TorqueObjectType HeroType
         {
-            get { return _player; }
-            set { _player = value; }
+            get { return _heroType; }
+            set { _heroType = value; }
         }
 
         private T2DSceneObject _gp_container;
@@ -38,7 +38,7 @@ namespace StarterGame2D
         
         protected override void _onEnter(T2DSceneObject ourObject, T2DSceneObject theirObject, T2DCollisionInfo info)
         {
-            if (!theirObject.TestObjectType(_player))
+            if (!theirObject.TestObjectType(_heroType))
                 return;
 
             // Stores the trigger's own position, not the point where the player touched it, so
@@ -55,7 +55,7 @@ namespace StarterGame2D
             _sceneObject = owner as T2DSceneObject;
             // GamePlayContainer must be set before registration, and it must hold a
             // gp_PlayerComponent; otherwise _onEnter has no component to update.
-            _playerComp = _gp_container.Components.FindComponent<gp_PlayerComponent>() as gp_PlayerComponent;
+            _playerComp = _gp_container.Components.FindComponent<gp_PlayerComponent>();
             return true;
         }
     }

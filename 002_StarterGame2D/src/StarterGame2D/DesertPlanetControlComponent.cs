@@ -134,11 +134,11 @@ namespace StarterGame2D
             // Gaps shrink as the stage goes on. At difficulty 2 the gap is between 1.0 and 3.0
             // seconds for the first event, and event 50 subtracts 1.0 more, giving 0.0 to 2.0
             // seconds. Later gaps can go negative, which makes that event fire on the next tick.
-            float temp = i * 0.02f;
+            float ramp = i * 0.02f;
             // Picks one of 18 templates, cases 0 to 17, so the default branch is never taken.
             int rand = TorqueUtil.GetFastRandomInt(18);
             eventList.Add(new SpawnTimeEvent());
-            eventList[i].EventTime = TorqueUtil.GetFastRandomFloat() * _randTime + (_minTime - temp);
+            eventList[i].EventTime = TorqueUtil.GetFastRandomFloat() * _randTime + (_minTime - ramp);
             switch(rand){
                 default:
                     break;

@@ -293,7 +293,7 @@ namespace StarterGame2D
             // insert at the first lower score, then drop the eleventh. A tie does not place.
             HighScoreData tmp;
             tmp.PlayerName = Instance.CurrentPlayerName;
-            tmp.Score = (int)Instance.PlayerScore;
+            tmp.Score = Instance.PlayerScore;
             tmp.Level = Instance.Difficulty;
 
             for (int i = 0; i < 10; i++)

@@ -345,12 +345,12 @@ namespace StarterGame2D
         /// <param name="physicsMaterial"></param>
         public static void BombDaBase(T2DSceneObject ourObject, T2DSceneObject theirObject, T2DCollisionInfo info, ref T2DResolveCollisionDelegate resolve, ref T2DCollisionMaterial physicsMaterial)
         {
-            gp_BombBonus weaponComp = ourObject.Components.FindComponent<gp_BombBonus>();
-            if (weaponComp != null)
+            gp_BombBonus bombComp = ourObject.Components.FindComponent<gp_BombBonus>();
+            if (bombComp != null)
             {
-                if (weaponComp.CollisionEffect != null)
+                if (bombComp.CollisionEffect != null)
                 {
-                    T2DSceneObject effect = weaponComp.CollisionEffect.Clone() as T2DSceneObject;
+                    T2DSceneObject effect = bombComp.CollisionEffect.Clone() as T2DSceneObject;
                     // The bomb effect appears at the camera position rather than at the pickup, so
                     // it is centred on the visible screen. A camera named "Camera" must be
                     // registered.
@@ -358,8 +358,8 @@ namespace StarterGame2D
                     effect.Position = cam.Position;
                     TorqueObjectDatabase.Instance.Register(effect);
                 }
-                if (weaponComp.PickupSound != GameSounds.None)
-                    PlaySFX(weaponComp.PickupSound);
+                if (bombComp.PickupSound != GameSounds.None)
+                    PlaySFX(bombComp.PickupSound);
 
             }
         }
@@ -376,15 +376,15 @@ namespace StarterGame2D
         /// </summary>
         public static void DoStars(T2DSceneObject ourObject, T2DSceneObject theirObject, T2DCollisionInfo info, ref T2DResolveCollisionDelegate resolve, ref T2DCollisionMaterial physicsMaterial)
         {
-            gp_StarBonus weaponComp = ourObject.Components.FindComponent<gp_StarBonus>();
+            gp_StarBonus starComp = ourObject.Components.FindComponent<gp_StarBonus>();
             // stars holds one counter per colour and then a second set three slots further on, so
             // it needs at least six entries. Both counters go up on each pickup.
-            Game.Instance.stars[(int)weaponComp.StarColor]++;
-            Game.Instance.stars[(int)weaponComp.StarColor + 3]++;
+            Game.Instance.stars[(int)starComp.StarColor]++;
+            Game.Instance.stars[(int)starComp.StarColor + 3]++;
 
             // The values added are Gold 10, Silver 5 and Bronze 1. Any other colour still updates
             // the per-colour counters but adds nothing to StarCount.
-            switch (weaponComp.StarColor)
+            switch (starComp.StarColor)
             {
                 case gp_StarBonus.StarType.Gold:
                     {
@@ -403,12 +403,12 @@ namespace StarterGame2D
                     }
             }
 
-            if (weaponComp.PickupSound != GameSounds.None)
-                PlaySFX(weaponComp.PickupSound);
+            if (starComp.PickupSound != GameSounds.None)
+                PlaySFX(starComp.PickupSound);
 
-            if (weaponComp.CollisionEffect != null)
+            if (starComp.CollisionEffect != null)
             {
-                T2DSceneObject effect = (T2DSceneObject)weaponComp.CollisionEffect.Clone();
+                T2DSceneObject effect = (T2DSceneObject)starComp.CollisionEffect.Clone();
                 effect.Position = ourObject.Position;
                 TorqueObjectDatabase.Instance.Register(effect);
             }
@@ -442,8 +442,8 @@ namespace StarterGame2D
                 // The new weapon settings are written to the player_TimerShoots on the hero's
                 // "gunmount" mounted object. The hero, that mount and that component must all be
                 // present.
-                T2DSceneObject homeBase2 = TorqueObjectDatabase.Instance.FindObject<T2DSceneObject>("hero");
-                T2DSceneObject gunmount = homeBase2.GetMountedObject("gunmount");
+                T2DSceneObject hero = TorqueObjectDatabase.Instance.FindObject<T2DSceneObject>("hero");
+                T2DSceneObject gunmount = hero.GetMountedObject("gunmount");
                 player_TimerShoots gunAI = gunmount.Components.FindComponent<player_TimerShoots>();
                 gunAI.Projectile = weaponComp.Projectile;
                 gunAI.ProjectileCount = weaponComp.ProjectileCount;

@@ -214,10 +214,10 @@ namespace StarterGame2D
         /// </summary>
         void popEvent()
         {
-            T2DSceneObject destructionEffect = (T2DSceneObject)TorqueObjectDatabase.Instance.FindObject<T2DSceneObject>(eventList[_currentEvent].SpawnObject).Clone();
+            T2DSceneObject spawned = (T2DSceneObject)TorqueObjectDatabase.Instance.FindObject<T2DSceneObject>(eventList[_currentEvent].SpawnObject).Clone();
 
-            destructionEffect.Position = eventList[_currentEvent].SpawnVector;
-            TorqueObjectDatabase.Instance.Register(destructionEffect);
+            spawned.Position = eventList[_currentEvent].SpawnVector;
+            TorqueObjectDatabase.Instance.Register(spawned);
 
 
 

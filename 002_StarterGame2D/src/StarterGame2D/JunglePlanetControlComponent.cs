@@ -126,11 +126,11 @@ namespace StarterGame2D
         private void _newEvent(int i){
             // The ramp is half of the desert's. At difficulty 2, event 79 subtracts 0.79, so the
             // gap is 0.21 to 2.21 seconds.
-            float temp = i*0.01f;
+            float ramp = i*0.01f;
             // Values 0 to 13 cover every case, so no event is left without a template.
             int rand = TorqueUtil.GetFastRandomInt(14);
             eventList.Add(new SpawnTimeEvent());
-            eventList[i].EventTime = TorqueUtil.GetFastRandomFloat() * _randTime + (_minTime-temp);
+            eventList[i].EventTime = TorqueUtil.GetFastRandomFloat() * _randTime + (_minTime-ramp);
             switch(rand){
                 default:
                     break;

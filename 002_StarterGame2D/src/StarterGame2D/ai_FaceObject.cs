@@ -67,15 +67,15 @@ namespace StarterGame2D {
             float ang = T2DVectorUtil.AngleFromTarget(_sceneObject.Position, _target.Position);
             // The offset is added to the current rotation, so a sprite drawn facing a different
             // way can still point at the target.
-            float HeadingSpeed = angleDiff(ang, _sceneObject.Rotation + _rotateOffset);
+            float headingDiff = angleDiff(ang, _sceneObject.Rotation + _rotateOffset);
             // The sign of the wrapped difference picks the shorter way round: positive turns the
             // object back and negative turns it forward.
-            if ( HeadingSpeed > 0 ) {
+            if ( headingDiff > 0 ) {
                 // A full step is taken each tick, so near the target the heading overshoots and
                 // swings back and forth by up to RotateSpeed times dt.
                 _sceneObject.Rotation += -_rotateSpeed * dt;
             }
-            if ( HeadingSpeed < 0 ) {
+            if ( headingDiff < 0 ) {
                 _sceneObject.Rotation += _rotateSpeed * dt;
             }
         }

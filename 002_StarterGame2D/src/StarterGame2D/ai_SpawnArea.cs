@@ -201,40 +201,40 @@ namespace StarterGame2D
                _mySide = (int) _spawnLocation;
                // Edges becomes a random side number starting at Top. If that draw yields 7, it
                // falls into the LeftTopRight re-roll below. That is why the 7 check comes second.
-               if (_mySide == 1)
+               if (_mySide == (int)SpawnSide.Edges)
                   _mySide = TorqueUtil.GetFastRandomInt(3, 7);
-               if (_mySide == 7)
+               if (_mySide == (int)SpawnSide.LeftTopRight)
                   _mySide = TorqueUtil.GetFastRandomInt(3, 6);
 
                switch (_mySide)
                {
-                  case 0: //Area
+                  case (int)SpawnSide.Area: //Area
                     
                      // Treats Position as the rectangle's centre. E.g. position (0,0) and size
                      // (100,50) give x in -50..50 and y in -25..25.
                      tSpawn.Position = new Vector2((TorqueUtil.GetFastRandomFloat() * _sceneObject.Size.X) + (_sceneObject.Position.X - (_sceneObject.Size.X / 2)), (TorqueUtil.GetFastRandomFloat() * _sceneObject.Size.Y) + (_sceneObject.Position.Y - (_sceneObject.Size.Y / 2)));
                      break;
 
-                  case 2: //center
+                  case (int)SpawnSide.Center: //center
                      tSpawn.Position = _sceneObject.Position;
                      break;
 
-                  case 3: //topEdge
+                  case (int)SpawnSide.Top: //topEdge
                      // Random x along the edge at Y = Position.Y - Size.Y / 2.
                      tSpawn.Position = new Vector2((TorqueUtil.GetFastRandomFloat() * _sceneObject.Size.X) + (_sceneObject.Position.X - (_sceneObject.Size.X / 2)), (_sceneObject.Position.Y - (_sceneObject.Size.Y / 2)));
                      break;
 
-                  case 4: //LeftEdge
+                  case (int)SpawnSide.Left: //LeftEdge
                      
                      tSpawn.Position = new Vector2((_sceneObject.Position.X - (_sceneObject.Size.X / 2)), (TorqueUtil.GetFastRandomFloat() * _sceneObject.Size.Y) + (_sceneObject.Position.Y - (_sceneObject.Size.Y / 2)));
                      break;
 
-                  case 5: //RightEdge
+                  case (int)SpawnSide.Right: //RightEdge
                      tSpawn.Position = new Vector2((_sceneObject.Position.X + (_sceneObject.Size.X / 2)), (TorqueUtil.GetFastRandomFloat() * _sceneObject.Size.Y) + (_sceneObject.Position.Y - (_sceneObject.Size.Y / 2)));
                     
                      break;
 
-                  case 6: //Bottom Edge
+                  case (int)SpawnSide.Bottom: //Bottom Edge
                      tSpawn.Position = new Vector2((TorqueUtil.GetFastRandomFloat() * _sceneObject.Size.X) + (_sceneObject.Position.X - (_sceneObject.Size.X / 2)), (_sceneObject.Position.Y + (_sceneObject.Size.Y / 2)));
                      break;
                }

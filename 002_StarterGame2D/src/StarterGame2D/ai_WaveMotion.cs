@@ -20,7 +20,7 @@ namespace StarterGame2D
 		private float			_amplitude;
 		private float			_speed;
 		private bool			_pathMotion;
-		private bool			_left;
+		private bool			_left2Right;
 		private int				_currentIndex;
 
 		public T2DSceneObject SceneObject
@@ -75,11 +75,11 @@ namespace StarterGame2D
 		{
 			get
 			{
-				return _left;
+				return _left2Right;
 			}
 			set
 			{
-				_left = value;
+				_left2Right = value;
 			}
 		}
 
@@ -102,12 +102,12 @@ namespace StarterGame2D
 			int x = (int)_sceneObject.Position.X + 64;
 			// Maps X from -64 to about 63.5 onto indices 0 to 255 at two entries per unit and
 			// clamps outside that range; for example, X = 0 gives index 128.
-			int i = (int)System.Math.Min(255, System.Math.Max( x * 2 , 0)); 
+			int i = System.Math.Min(255, System.Math.Max( x * 2 , 0)); 
 			_currentIndex = i;
 
 			Vector2 _dir;
 
-			if(_left)
+			if(_left2Right)
 			{
 				// The direction is not normalised, so the actual speed grows with the slope, up to
 				// about 1.41 times Speed where the sine is ±1.
@@ -172,7 +172,7 @@ namespace StarterGame2D
 
 			// Frequency is capped at 60 cycles across the table, roughly 4 samples per cycle, and
 			// the capped value is written back into the Frequency property.
-			_frequency = (float)System.Math.Min(_frequency,60);
+			_frequency = System.Math.Min(_frequency,60);
 			
 			for( int i = 0; i < _sineTable.Length; i++ )
 			{

@@ -18,7 +18,7 @@ namespace StarterGame2D
         private T2DSceneObject _sceneObject;
         private int _hitPoints;
         private T2DSceneObject _collisionEffect;
-        private GameJunkCompnent.GameSounds _fireSound;
+        private GameJunkCompnent.GameSounds _pickupSound;
         private int _fadeSeconds = 5;
         private float _currentTime;
         #endregion Private Members
@@ -70,8 +70,8 @@ namespace StarterGame2D
         /// </summary>
         public GameJunkCompnent.GameSounds PickupSound
         {
-            get { return _fireSound; }
-            set { _fireSound = value; }
+            get { return _pickupSound; }
+            set { _pickupSound = value; }
         }
         /// <summary>
         /// The number of seconds it takes for this object to vanish
@@ -124,12 +124,12 @@ namespace StarterGame2D
         public override void CopyTo(TorqueComponent obj)
         {
             base.CopyTo(obj);
-            gp_HealthBonus collisionEffect = ( obj as gp_HealthBonus );
-            collisionEffect.HitPoints = HitPoints;
-            collisionEffect.CollisionEffect = CollisionEffect;
-            collisionEffect.PickupSound = PickupSound;
+            gp_HealthBonus bonus = ( obj as gp_HealthBonus );
+            bonus.HitPoints = HitPoints;
+            bonus.CollisionEffect = CollisionEffect;
+            bonus.PickupSound = PickupSound;
 
-            collisionEffect.FadeSeconds = FadeSeconds;
+            bonus.FadeSeconds = FadeSeconds;
   
         } // CopyTo()
 

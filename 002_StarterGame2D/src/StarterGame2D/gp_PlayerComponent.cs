@@ -36,7 +36,7 @@ namespace StarterGame2D
         Vector2 _checkPoint;
         bool _killEm = false;
         float _collectTime;
-        int iTmp;
+        int _restartEventId;
 
         /// <summary>
         /// Returns the castSceneObject that this component is attached to
@@ -192,7 +192,7 @@ namespace StarterGame2D
                 if (!_instance._restartPending)
                 {
                     // The id is kept so _OnUnregister can cancel a restart still pending.
-                    iTmp = Game.Instance.Engine.GameTimeSchedule.Schedule(4000,
+                    _restartEventId = Game.Instance.Engine.GameTimeSchedule.Schedule(4000,
                                                 _instance.ScheduledRestart);
 
                     _instance._restartPending = true;
@@ -236,7 +236,7 @@ namespace StarterGame2D
             _instance = null;
             // Cancels the scheduled restart so it cannot fire on an unregistered component.
             if (_restartPending)
-                Game.Instance.Engine.GameTimeSchedule.Remove(iTmp);
+                Game.Instance.Engine.GameTimeSchedule.Remove(_restartEventId);
 
         }
 

@@ -73,11 +73,11 @@ namespace StarterGame2D
             set { _collisionEffect = value; }
         }
 
-        private GameJunkCompnent.GameSounds _fireSound;
+        private GameJunkCompnent.GameSounds _pickupSound;
         public GameJunkCompnent.GameSounds PickupSound
         {
-            get { return _fireSound; }
-            set { _fireSound = value; }
+            get { return _pickupSound; }
+            set { _pickupSound = value; }
         }
 
 

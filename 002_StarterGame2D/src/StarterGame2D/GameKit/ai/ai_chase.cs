@@ -241,7 +241,7 @@ namespace StarterGame2D.GameKit.ai
             TorqueObjectDatabase.Instance.Register(proj);
 
             // A zero sound value means no sound is played.
-            if (_fireSound != 0)
+            if (_fireSound != GameJunkCompnent.GameSounds.None)
 			       GameJunkCompnent.PlaySFX(_fireSound);
 
             _currentTime = 0;
