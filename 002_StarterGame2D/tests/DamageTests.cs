@@ -25,13 +25,13 @@ namespace StarterGame2D.Tests
             T2DSceneObject enemy = GameDriver.Spawn("spaceEnemy0", 0, -20);
             gp_TakesDamage health = enemy.Components.FindComponent<gp_TakesDamage>();
 
-            game.Hold(Pad.RightThumbUp, 0.45);
+            game.Hold(Pad.RightThumbUpButton, 0.45);
             game.Seconds(0.2);
             Assert.Equal(2, health.HitPoints);
             Assert.True(enemy.IsRegistered);
             Assert.Equal("Score: 0", Game.Instance.ScoreString);
 
-            game.Hold(Pad.RightThumbUp, 0.7);
+            game.Hold(Pad.RightThumbUpButton, 0.7);
             game.Seconds(0.2);
             Assert.False(enemy.IsRegistered);
             Assert.Equal("Score: 100", Game.Instance.ScoreString);

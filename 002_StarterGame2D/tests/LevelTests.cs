@@ -42,7 +42,7 @@ namespace StarterGame2D.Tests
             Game.Instance.PlayerScore = 700;
 
             hero.Position = new Vector2(175, 0);
-            game.Hold(Pad.LeftThumbRight, 1);
+            game.Hold(Pad.LeftThumbRightButton, 1);
             game.Seconds(0.1);
             Assert.NotNull(Dialog<GuiSpaceScoreScreen>());
             Assert.Contains("\"Victory!\" \"Level Score: 700\"", game.Shown.Last());

@@ -57,10 +57,10 @@ namespace StarterGame2D.Tests
             game.Seconds(0.1);
             Assert.Equal(Vector2.Zero, player.CheckPoint);
 
-            game.Hold(Pad.LeftThumbRight, 1.3);
+            game.Hold(Pad.LeftThumbRightButton, 1.3);
             Assert.Equal(new Vector2(30, 0), player.CheckPoint);
-            game.Hold(Pad.LeftThumbLeft, 1.5);
-            game.Hold(Pad.LeftThumbDown, 1.5);
+            game.Hold(Pad.LeftThumbLeftButton, 1.5);
+            game.Hold(Pad.LeftThumbDownButton, 1.5);
             Assert.Equal(new Vector2(0, 30), player.CheckPoint);
         }
 

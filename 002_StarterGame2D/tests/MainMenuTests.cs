@@ -17,23 +17,23 @@ namespace StarterGame2D.Tests
         {
             GameDriver game = new GameDriver().ToMainMenu();
 
-            game.Tap(Pad.DPadUp);
+            game.Tap(Pad.Up);
             Assert.Equal("quit_hi", Highlighted(game));
-            game.Tap(Pad.DPadDown);
+            game.Tap(Pad.Down);
             Assert.Equal("play_hi", Highlighted(game));
-            game.Tap(Pad.DPadDown);
+            game.Tap(Pad.Down);
             Assert.Equal("scores_hi", Highlighted(game));
         }
 
         [Fact]
-        public void LeftStickReachesTheMenuThroughItsOwnCommandNumbering()
+        public void LeftStickMovesTheMenuHighlightTheWayItIsBound()
         {
             GameDriver game = new GameDriver().ToMainMenu();
 
-            // The menu binds MoveCommandType.Player1Backward (stick down) to moving up.
-            game.Tap(Pad.LeftThumbDown);
+            // The menu binds the left stick down to moving up.
+            game.Tap(Pad.LeftThumbDownButton);
             Assert.Equal("quit_hi", Highlighted(game));
-            game.Tap(Pad.LeftThumbUp);
+            game.Tap(Pad.LeftThumbUpButton);
             Assert.Equal("play_hi", Highlighted(game));
         }
 
@@ -41,7 +41,7 @@ namespace StarterGame2D.Tests
         public void QuitInTrialModeOpensTheBuyScreenWhoseBEndsTheProgram()
         {
             GameDriver game = new GameDriver().ToMainMenu();
-            game.Tap(Pad.DPadUp);
+            game.Tap(Pad.Up);
 
             game.Tap(Pad.A);
             Assert.IsType<GuiBuyScreen>(game.Screen);
@@ -57,7 +57,7 @@ namespace StarterGame2D.Tests
             GameDriver game = new GameDriver(trial: false).ToMainMenu();
             Assert.Equal("GuiMainMenu: MainMenuScreen play play_hi scores options quit", game.Shown.Last());
 
-            game.Tap(Pad.DPadUp);
+            game.Tap(Pad.Up);
             game.Tap(Pad.A);
 
             Assert.IsType<GuiMainMenu>(game.Screen);

@@ -40,7 +40,7 @@ namespace StarterGame2D.Tests
             Assert.Equal("powerUp1", game.LastSound);
 
             GameDriver.Spawn("WeaponPickup", 0, 0);
-            game.Hold(Pad.RightThumbRight, 0.15);
+            game.Hold(Pad.RightThumbRightButton, 0.15);
             T2DSceneObject[] shots = GameDriver.Live(o => o.Components.FindComponent<gp_DealsDamage>() != null && o.Physics != null).ToArray();
             Assert.Equal(new[] { -150f * (float)System.Math.Sin(MathHelper.ToRadians(5)), 0f, 150f * (float)System.Math.Sin(MathHelper.ToRadians(5)) },
                 shots.Select(s => (float)System.Math.Round(s.Physics.Velocity.Y, 3)).OrderBy(y => y).ToArray(), new RoundedComparer());

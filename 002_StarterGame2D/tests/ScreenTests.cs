@@ -38,8 +38,8 @@ namespace StarterGame2D.Tests
 
         static GameDriver ToOptions(GameDriver game)
         {
-            game.Tap(Pad.DPadDown);
-            game.Tap(Pad.DPadDown);
+            game.Tap(Pad.Down);
+            game.Tap(Pad.Down);
             game.Tap(Pad.A);
             Assert.IsType<GuiOptionsScreen>(game.Screen);
             return game;
@@ -47,7 +47,7 @@ namespace StarterGame2D.Tests
 
         static GameDriver ToScores(GameDriver game)
         {
-            game.Tap(Pad.DPadDown);
+            game.Tap(Pad.Down);
             game.Tap(Pad.A);
             Assert.IsType<GuiHighScoresScreen>(game.Screen);
             return game;
@@ -74,8 +74,8 @@ namespace StarterGame2D.Tests
             Assert.IsType<GuiMainMenu>(game.Screen);
             ToOptions(game);
             game.Tap(Pad.B);
-            game.Tap(Pad.DPadUp);
-            game.Tap(Pad.DPadUp);
+            game.Tap(Pad.Up);
+            game.Tap(Pad.Up);
             game.Tap(Pad.A);
             Assert.IsType<GuiBuyScreen>(game.Screen);
             game.Tap(Pad.A);
@@ -100,7 +100,7 @@ namespace StarterGame2D.Tests
             Assert.Equal("normalLvl_hi", Highlighted(game));
             Game.Instance.Lives = -1;
 
-            game.Tap(Pad.DPadDown);
+            game.Tap(Pad.Down);
             game.Tap(Pad.A);
 
             Assert.IsType<GuiLoadScreen>(game.Screen);
@@ -168,11 +168,11 @@ namespace StarterGame2D.Tests
             GameDriver game = ToOptions(new GameDriver().ToMainMenu());
             Assert.Equal(new[] { "greenBar:218", "greenBar:218" }, Bars(game));
 
-            game.Tap(Pad.DPadRight);
+            game.Tap(Pad.Right);
             Assert.Equal(new[] { "greenBar:255", "greenBar:218" }, Bars(game));
-            game.Tap(Pad.LeftThumbDown);
+            game.Tap(Pad.LeftThumbDownButton);
             Assert.Equal("music_volume_hi", Highlighted(game));
-            game.Tap(Pad.LeftThumbLeft);
+            game.Tap(Pad.LeftThumbLeftButton);
 
             Assert.Equal(new[] { "greenBar:255", "greenBar:182" }, Bars(game));
             Assert.Equal(0.6363f, Game.Instance.SFXVol, 4);
@@ -190,8 +190,8 @@ namespace StarterGame2D.Tests
             Assert.IsType<GuiMainMenu>(game.Screen);
             ToOptions(game);
 
-            game.Tap(Pad.DPadDown);
-            game.Tap(Pad.DPadDown);
+            game.Tap(Pad.Down);
+            game.Tap(Pad.Down);
             Assert.EndsWith("credits credits_hi \"Press @  for credits\"", Line(game));
             game.Tap(Pad.A);
             Assert.Equal("GuiCreditsScreen: CreditsScreen \"Press @  for menu\"", Line(game));
@@ -217,8 +217,8 @@ namespace StarterGame2D.Tests
         public void BuyScreenXAsksForSignInAndStaysThenAPurchaseGivesWayToTheThankYouScreen()
         {
             GameDriver game = new GameDriver().ToMainMenu();
-            game.Tap(Pad.DPadUp);
-            game.Tap(Pad.DPadUp);
+            game.Tap(Pad.Up);
+            game.Tap(Pad.Up);
             game.Tap(Pad.A);
 
             game.Tap(Pad.X);
@@ -298,15 +298,15 @@ namespace StarterGame2D.Tests
             GameDriver game = ToOptions(new GameDriver().ToMainMenu());
 
             for (int i = 0; i < 7; i++)
-                game.Tap(Pad.DPadRight);
+                game.Tap(Pad.Right);
             Assert.Equal(1f, Game.Instance.SFXVol);
             Assert.Equal("greenBar:400", Bars(game)[0]);
 
             for (int i = 0; i < 13; i++)
-                game.Tap(Pad.DPadLeft);
+                game.Tap(Pad.Left);
             Assert.Equal(0f, Game.Instance.SFXVol);
             Assert.Equal("-", Bars(game)[0]);
-            game.Tap(Pad.DPadRight);
+            game.Tap(Pad.Right);
             Assert.Equal("greenBar:36", Bars(game)[0]);
         }
 
@@ -314,17 +314,17 @@ namespace StarterGame2D.Tests
         public void LevelMenuAndOptionsCursorsWrapAtBothEnds()
         {
             GameDriver game = ToOptions(new GameDriver().ToMainMenu());
-            game.Tap(Pad.DPadUp);
+            game.Tap(Pad.Up);
             Assert.Equal("credits_hi", Highlighted(game));
-            game.Tap(Pad.DPadDown);
+            game.Tap(Pad.Down);
             Assert.Equal("sfx_volume_hi", Highlighted(game));
 
             game.Tap(Pad.B);
             game.Tap(Pad.A);
-            game.Tap(Pad.DPadDown);
-            game.Tap(Pad.DPadDown);
+            game.Tap(Pad.Down);
+            game.Tap(Pad.Down);
             Assert.Equal("easyLvl_hi", Highlighted(game));
-            game.Tap(Pad.DPadUp);
+            game.Tap(Pad.Up);
             Assert.Equal("hardLvl_hi", Highlighted(game));
         }
     }

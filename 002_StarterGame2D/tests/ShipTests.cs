@@ -22,14 +22,14 @@ namespace StarterGame2D.Tests
             T2DSceneObject hero = Scene.Find("hero");
             T2DSceneObject gun = hero.GetMountedObject("gunmount");
 
-            game.Hold(Pad.LeftThumbRight, 1);
+            game.Hold(Pad.LeftThumbRightButton, 1);
             Assert.Equal(90, hero.Rotation);
             Assert.InRange(hero.Position.X, 19, 21);
             Assert.InRange(Vector2.Distance(hero.Position, Scene.Find("Camera").Position), 0, 0.5f);
             game.Seconds(0.1);
             Assert.Equal(Vector2.Zero, hero.Physics.Velocity);
 
-            game.Hold(Pad.RightThumbUp, 0.3);
+            game.Hold(Pad.RightThumbUpButton, 0.3);
             Assert.Equal(0, gun.Rotation);
             Assert.InRange(Vector2.Distance(hero.Position + new Vector2(2, 0), gun.Position), 0, 0.001f); // the link point turns with the ship
             T2DSceneObject shot = Assert.Single(Shots());
@@ -37,7 +37,7 @@ namespace StarterGame2D.Tests
             // Released, the gun stops; the shot dies where the camera's view ends.
             game.Seconds(0.5);
             Assert.Empty(Shots());
-            game.Hold(Pad.RightThumbLeft, 0.05);
+            game.Hold(Pad.RightThumbLeftButton, 0.05);
             Assert.Equal(270, gun.Rotation);
         }
     
@@ -51,7 +51,7 @@ namespace StarterGame2D.Tests
             Assert.Equal("GuiPauseScreen", GarageGames.Torque.GUI.GUICanvas.Instance.DialogControls.Single().Name);
             Assert.Equal(0, game.Engine.GameTimeScale);
             // The pause screen's map shadows the ship's: the stick moves nothing, Start pushes no second pause.
-            game.Hold(Pad.LeftThumbRight, 0.5);
+            game.Hold(Pad.LeftThumbRightButton, 0.5);
             game.Tap(Pad.Start);
             Assert.Equal(Vector2.Zero, hero.Position);
             Assert.Single(GarageGames.Torque.GUI.GUICanvas.Instance.DialogControls);
@@ -59,7 +59,7 @@ namespace StarterGame2D.Tests
             game.Tap(Pad.A);
             Assert.Empty(GarageGames.Torque.GUI.GUICanvas.Instance.DialogControls);
             Assert.Equal(1, game.Engine.GameTimeScale);
-            game.Hold(Pad.LeftThumbRight, 0.5);
+            game.Hold(Pad.LeftThumbRightButton, 0.5);
             Assert.True(hero.Position.X > 9);
 
             game.Tap(Pad.Start);

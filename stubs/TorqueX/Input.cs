@@ -11,10 +11,10 @@ namespace GarageGames.Torque.Sim
 {
     public enum MoveMapTypes
     {
-        Pri_Y_Axis,
-        Neg_Y_Axix,
-        Pri_X_Axis,
-        Neg_X_Axis,
+        StickDigitalUp,
+        StickDigitalDown,
+        StickDigitalRight,
+        StickDigitalLeft,
     }
 
     public class InputMap
@@ -62,10 +62,10 @@ namespace GarageGames.Torque.Sim
             {
                 if (Player == null)
                     return;
-                if (binding.MoveType == MoveMapTypes.Pri_X_Axis || binding.MoveType == MoveMapTypes.Neg_X_Axis)
-                    Player.Move.Sticks[binding.Stick].X = binding.MoveType == MoveMapTypes.Pri_X_Axis ? value : -value;
+                if (binding.MoveType == MoveMapTypes.StickDigitalRight || binding.MoveType == MoveMapTypes.StickDigitalLeft)
+                    Player.Move.Sticks[binding.Stick].X = binding.MoveType == MoveMapTypes.StickDigitalRight ? value : -value;
                 else
-                    Player.Move.Sticks[binding.Stick].Y = binding.MoveType == MoveMapTypes.Pri_Y_Axis ? value : -value;
+                    Player.Move.Sticks[binding.Stick].Y = binding.MoveType == MoveMapTypes.StickDigitalUp ? value : -value;
             }
             else if (make && binding.Make != null)
                 binding.Make();
@@ -208,9 +208,9 @@ namespace GarageGames.Torque.Sim
         {
             Start = 32,
             A = 1024, B, X, Y, Back, LeftShoulder, RightShoulder, LeftTrigger, RightTrigger,
-            DPadUp, DPadDown, DPadLeft, DPadRight,
-            LeftThumbUp, LeftThumbDown, LeftThumbLeft, LeftThumbRight,
-            RightThumbUp, RightThumbDown, RightThumbLeft, RightThumbRight,
+            Up, Down, Left, Right,
+            LeftThumbUpButton, LeftThumbDownButton, LeftThumbLeftButton, LeftThumbRightButton,
+            RightThumbUpButton, RightThumbDownButton, RightThumbLeftButton, RightThumbRightButton,
         }
 
         /// <summary>
@@ -223,12 +223,12 @@ namespace GarageGames.Torque.Sim
             { GamePadObjects.X, Buttons.X }, { GamePadObjects.Y, Buttons.Y },
             { GamePadObjects.LeftShoulder, Buttons.LeftShoulder }, { GamePadObjects.RightShoulder, Buttons.RightShoulder },
             { GamePadObjects.LeftTrigger, Buttons.LeftTrigger }, { GamePadObjects.RightTrigger, Buttons.RightTrigger },
-            { GamePadObjects.DPadUp, Buttons.DPadUp }, { GamePadObjects.DPadDown, Buttons.DPadDown },
-            { GamePadObjects.DPadLeft, Buttons.DPadLeft }, { GamePadObjects.DPadRight, Buttons.DPadRight },
-            { GamePadObjects.LeftThumbUp, Buttons.LeftThumbstickUp }, { GamePadObjects.LeftThumbDown, Buttons.LeftThumbstickDown },
-            { GamePadObjects.LeftThumbLeft, Buttons.LeftThumbstickLeft }, { GamePadObjects.LeftThumbRight, Buttons.LeftThumbstickRight },
-            { GamePadObjects.RightThumbUp, Buttons.RightThumbstickUp }, { GamePadObjects.RightThumbDown, Buttons.RightThumbstickDown },
-            { GamePadObjects.RightThumbLeft, Buttons.RightThumbstickLeft }, { GamePadObjects.RightThumbRight, Buttons.RightThumbstickRight },
+            { GamePadObjects.Up, Buttons.DPadUp }, { GamePadObjects.Down, Buttons.DPadDown },
+            { GamePadObjects.Left, Buttons.DPadLeft }, { GamePadObjects.Right, Buttons.DPadRight },
+            { GamePadObjects.LeftThumbUpButton, Buttons.LeftThumbstickUp }, { GamePadObjects.LeftThumbDownButton, Buttons.LeftThumbstickDown },
+            { GamePadObjects.LeftThumbLeftButton, Buttons.LeftThumbstickLeft }, { GamePadObjects.LeftThumbRightButton, Buttons.LeftThumbstickRight },
+            { GamePadObjects.RightThumbUpButton, Buttons.RightThumbstickUp }, { GamePadObjects.RightThumbDownButton, Buttons.RightThumbstickDown },
+            { GamePadObjects.RightThumbLeftButton, Buttons.RightThumbstickLeft }, { GamePadObjects.RightThumbRightButton, Buttons.RightThumbstickRight },
         };
 
         internal XGamePadDevice(InputManager manager, int id) : base(manager, id, "gamepad" + id)
@@ -239,8 +239,7 @@ namespace GarageGames.Torque.Sim
         public float RightMotor { get; internal set; }
 
         /// <summary>
-        /// Every id the game may bind for the control: this engine's number (which the game's own
-        /// command enums share) and the XNA Buttons value.
+        /// Every id the game may bind for the control: this engine's number and the XNA Buttons value.
         /// </summary>
         public static int[] ObjectIds(GamePadObjects control)
         {
@@ -275,12 +274,12 @@ namespace GarageGames.Torque.Sim
 
         public static readonly Dictionary<ConsoleKey, XGamePadDevice.GamePadObjects> PadKeys = new Dictionary<ConsoleKey, XGamePadDevice.GamePadObjects>
         {
-            { ConsoleKey.UpArrow, XGamePadDevice.GamePadObjects.DPadUp }, { ConsoleKey.DownArrow, XGamePadDevice.GamePadObjects.DPadDown },
-            { ConsoleKey.LeftArrow, XGamePadDevice.GamePadObjects.DPadLeft }, { ConsoleKey.RightArrow, XGamePadDevice.GamePadObjects.DPadRight },
-            { ConsoleKey.I, XGamePadDevice.GamePadObjects.LeftThumbUp }, { ConsoleKey.K, XGamePadDevice.GamePadObjects.LeftThumbDown },
-            { ConsoleKey.J, XGamePadDevice.GamePadObjects.LeftThumbLeft }, { ConsoleKey.L, XGamePadDevice.GamePadObjects.LeftThumbRight },
-            { ConsoleKey.T, XGamePadDevice.GamePadObjects.RightThumbUp }, { ConsoleKey.G, XGamePadDevice.GamePadObjects.RightThumbDown },
-            { ConsoleKey.F, XGamePadDevice.GamePadObjects.RightThumbLeft }, { ConsoleKey.H, XGamePadDevice.GamePadObjects.RightThumbRight },
+            { ConsoleKey.UpArrow, XGamePadDevice.GamePadObjects.Up }, { ConsoleKey.DownArrow, XGamePadDevice.GamePadObjects.Down },
+            { ConsoleKey.LeftArrow, XGamePadDevice.GamePadObjects.Left }, { ConsoleKey.RightArrow, XGamePadDevice.GamePadObjects.Right },
+            { ConsoleKey.I, XGamePadDevice.GamePadObjects.LeftThumbUpButton }, { ConsoleKey.K, XGamePadDevice.GamePadObjects.LeftThumbDownButton },
+            { ConsoleKey.J, XGamePadDevice.GamePadObjects.LeftThumbLeftButton }, { ConsoleKey.L, XGamePadDevice.GamePadObjects.LeftThumbRightButton },
+            { ConsoleKey.T, XGamePadDevice.GamePadObjects.RightThumbUpButton }, { ConsoleKey.G, XGamePadDevice.GamePadObjects.RightThumbDownButton },
+            { ConsoleKey.F, XGamePadDevice.GamePadObjects.RightThumbLeftButton }, { ConsoleKey.H, XGamePadDevice.GamePadObjects.RightThumbRightButton },
             { ConsoleKey.Spacebar, XGamePadDevice.GamePadObjects.A }, { ConsoleKey.B, XGamePadDevice.GamePadObjects.B },
             { ConsoleKey.X, XGamePadDevice.GamePadObjects.X }, { ConsoleKey.Y, XGamePadDevice.GamePadObjects.Y },
             { ConsoleKey.P, XGamePadDevice.GamePadObjects.Start }, { ConsoleKey.Backspace, XGamePadDevice.GamePadObjects.Back },
@@ -386,40 +385,5 @@ namespace GarageGames.Torque.Sim
             else
                 _input.Keyboard.Release((Keys)(int)key);
         }
-    }
-}
-
-namespace GarageGames.Torque.GUI
-{
-    // The game's command enums for the pad. Each member takes the number of the pad control it
-    // stands for, so a press of that control reaches it (see XGamePadDevice.ObjectIds).
-    using Pad = GarageGames.Torque.Sim.XGamePadDevice.GamePadObjects;
-
-    public enum InputEvent
-    {
-        DPadUp = (int)Pad.DPadUp, DPadDown = (int)Pad.DPadDown, LeftThumbUp = (int)Pad.LeftThumbUp, LeftThumbDown = (int)Pad.LeftThumbDown,
-        ButtonA = (int)Pad.A, ButtonB = (int)Pad.B, ButtonBack = (int)Pad.Back,
-    }
-
-    public enum MoveCommandType
-    {
-        Player1Forward = (int)Pad.LeftThumbUp, Player1Backward = (int)Pad.LeftThumbDown, Player1Fire = (int)Pad.A,
-    }
-
-    public enum InputControl
-    {
-        MOVE_FORWARD = (int)Pad.LeftThumbUp, MOVE_BACKWARD = (int)Pad.LeftThumbDown, MOVE_LEFT = (int)Pad.LeftThumbLeft, MOVE_RIGHT = (int)Pad.LeftThumbRight,
-        MENU_UP = (int)Pad.DPadUp, MENU_DOWN = (int)Pad.DPadDown, MENU_LEFT = (int)Pad.DPadLeft, MENU_RIGHT = (int)Pad.DPadRight,
-        MENU_SELECT = (int)Pad.A, THROTTLE_SHOOT = (int)Pad.A, JUMP = (int)Pad.B, PAUSE = (int)Pad.Start,
-    }
-
-    public enum Commands
-    {
-        MenuAccept = (int)Pad.A, Player1Jump = (int)Pad.B, Player1Up = (int)Pad.DPadUp, Player1Down = (int)Pad.DPadDown,
-    }
-
-    public enum InputCommand
-    {
-        A_ButtonID = (int)Pad.A, Start_ButtonID = (int)Pad.Start,
     }
 }

@@ -64,7 +64,6 @@ namespace GarageGames.Torque.BSP { internal static class NotUsed { } }
 namespace GarageGames.Torque.Core.MMath { internal static class NotUsed { } }
 namespace GarageGames.Torque.Core.Xml { internal static class NotUsed { } }
 namespace GarageGames.Torque.Debug { internal static class NotUsed { } }
-namespace GarageGames.Torque.Material { internal static class NotUsed { } }
 namespace GarageGames.Torque.Platform { internal static class NotUsed { } }
 namespace GarageGames.Torque.RenderManager { internal static class NotUsed { } }
 namespace GarageGames.Torque.SceneGraph { internal static class NotUsed { } }
@@ -73,5 +72,4 @@ namespace GarageGames.Torque.T2D.Physics { internal static class NotUsed { } }
 namespace GarageGames.Torque.T2D.PostFX { internal static class NotUsed { } }
 namespace GarageGames.Torque.T2D.Util { internal static class NotUsed { } }
 namespace GarageGames.Torque.X2D { internal static class NotUsed { } }
-namespace GarageGames.Torque.Xna { internal static class NotUsed { } }
 namespace Post.ParticleFireSmoke { internal static class NotUsed { } }

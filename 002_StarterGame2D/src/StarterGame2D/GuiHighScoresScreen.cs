@@ -5,7 +5,7 @@ using System;
 using GarageGames.Torque.GUI;
 using Microsoft.Xna.Framework.Graphics;
 using GarageGames.Torque.Core;
-using GarageGames.Torque.Material;
+using GarageGames.Torque.Materials;
 using GarageGames.Torque.RenderManager;
 using GarageGames.Torque.XNA;
 using GarageGames.Torque.BSP;
@@ -192,8 +192,8 @@ namespace StarterGame2D
         {
             // The gamepad bindings pass the controller index directly as the device, while the
             // level menu first looks the device up with FindDevice.
-            InputMap.BindCommand(Game.Instance.Player1ControllerIndex, (int)InputEvent.ButtonA, null, On_Accept);
-            InputMap.BindCommand(Game.Instance.Player1ControllerIndex, (int)InputEvent.ButtonBack, null, On_Accept);
+            InputMap.BindCommand(Game.Instance.Player1ControllerIndex, (int)XGamePadDevice.GamePadObjects.A, null, On_Accept);
+            InputMap.BindCommand(Game.Instance.Player1ControllerIndex, (int)XGamePadDevice.GamePadObjects.Back, null, On_Accept);
 
             int deviceIndex = InputManager.Instance.FindDevice("keyboard");
             // Every bound input, including Escape, does the same thing and returns to the main

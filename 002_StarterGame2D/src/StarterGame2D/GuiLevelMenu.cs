@@ -5,7 +5,7 @@ using System.Collections;
 using GarageGames.Torque.GUI;
 using Microsoft.Xna.Framework.Graphics;
 using GarageGames.Torque.Core;
-using GarageGames.Torque.Material;
+using GarageGames.Torque.Materials;
 using GarageGames.Torque.RenderManager;
 using GarageGames.Torque.XNA;
 using GarageGames.Torque.BSP;
@@ -177,13 +177,13 @@ namespace StarterGame2D
             int deviceIndex = InputManager.Instance.FindDevice("gamepad" + Game.Instance.Player1ControllerIndex);
             // D-pad and stick react on press, the keyboard arrows on release; A, B and Back react
             // on release so one press fires once.
-            InputMap.BindCommand(deviceIndex, (int)InputEvent.DPadUp, MoveUp, null);
-            InputMap.BindCommand(deviceIndex, (int)InputEvent.DPadDown, MoveDown, null);
-            InputMap.BindCommand(deviceIndex, (int)InputEvent.LeftThumbUp, MoveUp, null);
-            InputMap.BindCommand(deviceIndex, (int)InputEvent.LeftThumbDown, MoveDown, null);
-            InputMap.BindCommand(deviceIndex, (int)InputEvent.ButtonA, null, Select);
-            InputMap.BindCommand(deviceIndex, (int)InputEvent.ButtonB, null, goBack);
-            InputMap.BindCommand(deviceIndex, (int)InputEvent.ButtonBack, null, goBack);
+            InputMap.BindCommand(deviceIndex, (int)XGamePadDevice.GamePadObjects.Up, MoveUp, null);
+            InputMap.BindCommand(deviceIndex, (int)XGamePadDevice.GamePadObjects.Down, MoveDown, null);
+            InputMap.BindCommand(deviceIndex, (int)XGamePadDevice.GamePadObjects.LeftThumbUpButton, MoveUp, null);
+            InputMap.BindCommand(deviceIndex, (int)XGamePadDevice.GamePadObjects.LeftThumbDownButton, MoveDown, null);
+            InputMap.BindCommand(deviceIndex, (int)XGamePadDevice.GamePadObjects.A, null, Select);
+            InputMap.BindCommand(deviceIndex, (int)XGamePadDevice.GamePadObjects.B, null, goBack);
+            InputMap.BindCommand(deviceIndex, (int)XGamePadDevice.GamePadObjects.Back, null, goBack);
 
             int keyboard = InputManager.Instance.FindDevice("keyboard");
             InputMap.BindCommand(keyboard, (int)Microsoft.Xna.Framework.Input.Keys.Down, null, MoveDown);

@@ -1,5 +1,4 @@
 using GarageGames.Torque.AI;
-using GarageGames.Torque.Xna;
 using GarageGames.Torque.Core;
 using GarageGames.Torque.GUI;
 using GarageGames.Torque.XNA;
@@ -84,8 +83,8 @@ namespace StarterGame2D
         }
         private void SetupInputMap()
         {
-            InputMap.BindCommand(Game.Instance.Player1ControllerIndex, (int)InputCommand.A_ButtonID, null, On_Accept);
-            InputMap.BindCommand(Game.Instance.Player1ControllerIndex, (int)InputCommand.Start_ButtonID, null, On_Accept);
+            InputMap.BindCommand(Game.Instance.Player1ControllerIndex, (int)XGamePadDevice.GamePadObjects.A, null, On_Accept);
+            InputMap.BindCommand(Game.Instance.Player1ControllerIndex, (int)XGamePadDevice.GamePadObjects.Start, null, On_Accept);
             int kInput = InputManager.Instance.FindDevice("keyboard");
             InputMap.BindCommand(kInput, (int)Keys.A, null, On_Accept);
             InputMap.BindCommand(kInput, (int)Keys.Enter, null, On_Accept);

@@ -8,6 +8,7 @@ namespace StarterGame2D
     using Microsoft.Xna.Framework.Graphics;
     using Microsoft.Xna.Framework.Input;
     using GarageGames.Torque.MathUtil;
+    using GarageGames.Torque.Sim;
 
     /// <summary>
     /// Shows the jungle load art and waits for confirm. It then waits some renders before swapping
@@ -67,8 +68,7 @@ namespace StarterGame2D
 
         void SetupInputMap()
         {
-            this.InputMap.BindCommand(Game.Instance.Player1ControllerIndex, (int)InputControl.THROTTLE_SHOOT, null, On_Accept);
-            this.InputMap.BindCommand(Game.Instance.Player1ControllerIndex, (int)InputControl.MENU_SELECT, null, On_Accept);
+            this.InputMap.BindCommand(Game.Instance.Player1ControllerIndex, (int)XGamePadDevice.GamePadObjects.A, null, On_Accept);
 
             int keyboard = GarageGames.Torque.Sim.InputManager.Instance.FindDevice("keyboard");
             this.InputMap.BindCommand(keyboard, (int)Keys.A, null, On_Accept);

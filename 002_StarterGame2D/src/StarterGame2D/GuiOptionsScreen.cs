@@ -198,20 +198,20 @@ namespace StarterGame2D
         void SetupInputMap()
         {
             int gamepad = InputManager.Instance.FindDevice("gamepad" + Game.Instance.Player1ControllerIndex);
-            this.InputMap.BindCommand(gamepad, (int)InputControl.MOVE_FORWARD, MoveUp, null);
-            this.InputMap.BindCommand(gamepad, (int)InputControl.MOVE_BACKWARD, MoveDown, null);
-            this.InputMap.BindCommand(gamepad, (int)InputControl.MOVE_LEFT, volDown, null);
-            this.InputMap.BindCommand(gamepad, (int)InputControl.MOVE_RIGHT, volUp, null);
-            this.InputMap.BindCommand(gamepad, (int)InputControl.MENU_UP, MoveUp, null);
-            this.InputMap.BindCommand(gamepad, (int)InputControl.MENU_DOWN, MoveDown, null);
-            this.InputMap.BindCommand(gamepad, (int)InputControl.MENU_LEFT, volDown, null);
-            this.InputMap.BindCommand(gamepad, (int)InputControl.MENU_RIGHT, volUp, null);
+            this.InputMap.BindCommand(gamepad, (int)XGamePadDevice.GamePadObjects.LeftThumbUpButton, MoveUp, null);
+            this.InputMap.BindCommand(gamepad, (int)XGamePadDevice.GamePadObjects.LeftThumbDownButton, MoveDown, null);
+            this.InputMap.BindCommand(gamepad, (int)XGamePadDevice.GamePadObjects.LeftThumbLeftButton, volDown, null);
+            this.InputMap.BindCommand(gamepad, (int)XGamePadDevice.GamePadObjects.LeftThumbRightButton, volUp, null);
+            this.InputMap.BindCommand(gamepad, (int)XGamePadDevice.GamePadObjects.Up, MoveUp, null);
+            this.InputMap.BindCommand(gamepad, (int)XGamePadDevice.GamePadObjects.Down, MoveDown, null);
+            this.InputMap.BindCommand(gamepad, (int)XGamePadDevice.GamePadObjects.Left, volDown, null);
+            this.InputMap.BindCommand(gamepad, (int)XGamePadDevice.GamePadObjects.Right, volUp, null);
             // Select and GoBack are passed as the second handler, unlike the movement commands,
             // which use the first.
-            this.InputMap.BindCommand(gamepad, (int)InputControl.THROTTLE_SHOOT, null, Select);
-            this.InputMap.BindCommand(gamepad, (int)InputControl.JUMP, null, GoBack);
-            // PAUSE is bound with no handlers, so it does nothing on this screen.
-            this.InputMap.BindCommand(gamepad, (int)InputControl.PAUSE, null, null);
+            this.InputMap.BindCommand(gamepad, (int)XGamePadDevice.GamePadObjects.A, null, Select);
+            this.InputMap.BindCommand(gamepad, (int)XGamePadDevice.GamePadObjects.B, null, GoBack);
+            // Start is bound with no handlers, so it does nothing on this screen.
+            this.InputMap.BindCommand(gamepad, (int)XGamePadDevice.GamePadObjects.Start, null, null);
         }
 
         private void MoveDown()

@@ -83,12 +83,12 @@ namespace StarterGame2D {
         /// </summary>
         private void SetupInputMap() {
             //Continue the game on the accept button.
-            InputMap.BindCommand(Game.Instance.Player1ControllerIndex, (int)Commands.MenuAccept, null, On_A);
+            InputMap.BindCommand(Game.Instance.Player1ControllerIndex, (int)XGamePadDevice.GamePadObjects.A, null, On_A);
             //Exit to the high scores on the second button.
-            InputMap.BindCommand(Game.Instance.Player1ControllerIndex, (int)Commands.Player1Jump, null, On_B);
+            InputMap.BindCommand(Game.Instance.Player1ControllerIndex, (int)XGamePadDevice.GamePadObjects.B, null, On_B);
             //Up and down are not used as of now.
-            InputMap.BindCommand(Game.Instance.Player1ControllerIndex, (int)Commands.Player1Up, null, null);
-            InputMap.BindCommand(Game.Instance.Player1ControllerIndex, (int)Commands.Player1Down, null, null);
+            InputMap.BindCommand(Game.Instance.Player1ControllerIndex, (int)XGamePadDevice.GamePadObjects.Up, null, null);
+            InputMap.BindCommand(Game.Instance.Player1ControllerIndex, (int)XGamePadDevice.GamePadObjects.Down, null, null);
             //Give access to the key control.s
             InputManager.Instance.PushInputMap(InputMap);
         }

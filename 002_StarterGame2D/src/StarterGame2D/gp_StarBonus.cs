@@ -11,7 +11,7 @@ using GarageGames.Torque.RenderManager;
 using GarageGames.Torque.Sim;
 using GarageGames.Torque.SceneGraph;
 using GarageGames.Torque.Util;
-using GarageGames.Torque.Material;
+using GarageGames.Torque.Materials;
 using GarageGames.Torque.T2D;
 #endregion
 

@@ -211,15 +211,15 @@ namespace StarterGame2D
             int device = InputManager.Instance.FindDevice("gamepad" + Game.Instance.Player1ControllerIndex);
             
             //Move Up
-            InputMap.BindCommand(device, (int)MoveCommandType.Player1Backward, new InputMap.MakeDelegate(MoveUp), null); 
-            InputMap.BindCommand(device, (int)MoveCommandType.Player1Forward, new InputMap.MakeDelegate(MoveDown), null);
+            InputMap.BindCommand(device, (int)XGamePadDevice.GamePadObjects.LeftThumbDownButton, new InputMap.MakeDelegate(MoveUp), null); 
+            InputMap.BindCommand(device, (int)XGamePadDevice.GamePadObjects.LeftThumbUpButton, new InputMap.MakeDelegate(MoveDown), null);
 
             //Move Up
             InputMap.BindCommand(device, (int)Buttons.DPadUp, new InputMap.MakeDelegate(MoveUp), null); 
             InputMap.BindCommand(device, (int)Buttons.DPadDown, new InputMap.MakeDelegate(MoveDown), null);
 
             //Select button
-            InputMap.BindCommand(device, (int)MoveCommandType.Player1Fire, null, new InputMap.BreakDelegate(Select));
+            InputMap.BindCommand(device, (int)XGamePadDevice.GamePadObjects.A, null, new InputMap.BreakDelegate(Select));
 
             //Bloody back button
             InputMap.BindCommand(device, (int)Buttons.Start, null, null); //For PC xbox controllers

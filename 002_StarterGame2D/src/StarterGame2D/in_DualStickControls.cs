@@ -318,31 +318,31 @@ namespace StarterGame2D
             // still replaces any earlier bindings for this player.
             if (keyboardId >= 0)
             {
-                playerInputMap.BindMove(keyboardId, (int)_kbControlForward, MoveMapTypes.Pri_Y_Axis, 0);
-                playerInputMap.BindMove(keyboardId, (int)_kbControlBack, MoveMapTypes.Neg_Y_Axix, 0);
-                playerInputMap.BindMove(keyboardId, (int)_kbControlRight, MoveMapTypes.Pri_X_Axis, 0);
-                playerInputMap.BindMove(keyboardId, (int)_kbControlLeft, MoveMapTypes.Neg_X_Axis, 0);
+                playerInputMap.BindMove(keyboardId, (int)_kbControlForward, MoveMapTypes.StickDigitalUp, 0);
+                playerInputMap.BindMove(keyboardId, (int)_kbControlBack, MoveMapTypes.StickDigitalDown, 0);
+                playerInputMap.BindMove(keyboardId, (int)_kbControlRight, MoveMapTypes.StickDigitalRight, 0);
+                playerInputMap.BindMove(keyboardId, (int)_kbControlLeft, MoveMapTypes.StickDigitalLeft, 0);
             }
             if (deviceId >= 0)
             {
                 //Forward / Backward - use think stick for some reason.
-                playerInputMap.BindMove(deviceId, (int)Buttons.LeftThumbstickUp, MoveMapTypes.Pri_Y_Axis, 0);
-                playerInputMap.BindMove(deviceId, (int)Buttons.LeftThumbstickDown, MoveMapTypes.Neg_Y_Axix, 0);
-                playerInputMap.BindMove(deviceId, (int)Buttons.LeftThumbstickRight, MoveMapTypes.Pri_X_Axis, 0);
-                playerInputMap.BindMove(deviceId, (int)Buttons.LeftThumbstickLeft, MoveMapTypes.Neg_X_Axis, 0);
+                playerInputMap.BindMove(deviceId, (int)Buttons.LeftThumbstickUp, MoveMapTypes.StickDigitalUp, 0);
+                playerInputMap.BindMove(deviceId, (int)Buttons.LeftThumbstickDown, MoveMapTypes.StickDigitalDown, 0);
+                playerInputMap.BindMove(deviceId, (int)Buttons.LeftThumbstickRight, MoveMapTypes.StickDigitalRight, 0);
+                playerInputMap.BindMove(deviceId, (int)Buttons.LeftThumbstickLeft, MoveMapTypes.StickDigitalLeft, 0);
 
                 //Aiming stuff - use the right thumb stick
-                playerInputMap.BindMove(deviceId, (int)Buttons.RightThumbstickUp, MoveMapTypes.Pri_Y_Axis, 1);
-                playerInputMap.BindMove(deviceId, (int)Buttons.RightThumbstickDown, MoveMapTypes.Neg_Y_Axix, 1);
-                playerInputMap.BindMove(deviceId, (int)Buttons.RightThumbstickRight, MoveMapTypes.Pri_X_Axis, 1);
-                playerInputMap.BindMove(deviceId, (int)Buttons.RightThumbstickLeft, MoveMapTypes.Neg_X_Axis, 1);
+                playerInputMap.BindMove(deviceId, (int)Buttons.RightThumbstickUp, MoveMapTypes.StickDigitalUp, 1);
+                playerInputMap.BindMove(deviceId, (int)Buttons.RightThumbstickDown, MoveMapTypes.StickDigitalDown, 1);
+                playerInputMap.BindMove(deviceId, (int)Buttons.RightThumbstickRight, MoveMapTypes.StickDigitalRight, 1);
+                playerInputMap.BindMove(deviceId, (int)Buttons.RightThumbstickLeft, MoveMapTypes.StickDigitalLeft, 1);
                 
                 playerInputMap.BindCommand(deviceId, (int)Buttons.Start, _pauseMenu, null); //Pause button
                 
                 // These buttons are bound with no handlers, so shoulder, fire and bomb do nothing
                 // here; shooting is driven by the right stick.
                 playerInputMap.BindCommand(deviceId, (int)Buttons.RightShoulder, null, null);
-                playerInputMap.BindCommand(deviceId, (int)MoveCommandType.Player1Fire, null, null);
+                playerInputMap.BindCommand(deviceId, (int)XGamePadDevice.GamePadObjects.A, null, null);
 
                 playerInputMap.BindCommand(deviceId, (int)Buttons.B, null, null);//bomb button
 
