@@ -1,5 +1,5 @@
 // Stand-in for the Torque X engine's game and engine component (GarageGames.Torque.GameUtil,
-// GarageGames.Torque.XNA), its scene loader and its sound groups (GarageGames.Torque.SFX). It runs
+// GarageGames.Torque.XNA), its scene loader and its sound groups. It runs
 // a game headless in a terminal at a fixed step; MonoGame's Game is not used, since it opens a
 // window, so TorqueGame carries its own components and loop.
 using System;
@@ -181,7 +181,7 @@ namespace GarageGames.Torque.XNA
     }
 }
 
-namespace GarageGames.Torque.SFX
+namespace GarageGames.Torque.GameUtil
 {
     public class SoundManager
     {

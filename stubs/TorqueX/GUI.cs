@@ -31,7 +31,7 @@ namespace GarageGames.Torque.GUI
 
     public enum HorizSizing
     {
-        Fixed,
+        Right,
         Width,
         Left,
     }

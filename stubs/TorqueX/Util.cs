@@ -58,18 +58,7 @@ namespace GarageGames.Torque.Materials
     }
 }
 
-namespace GarageGames.Torque.AI { internal static class NotUsed { } }
-namespace GarageGames.Torque.Audio { internal static class NotUsed { } }
-namespace GarageGames.Torque.BSP { internal static class NotUsed { } }
-namespace GarageGames.Torque.Core.MMath { internal static class NotUsed { } }
 namespace GarageGames.Torque.Core.Xml { internal static class NotUsed { } }
-namespace GarageGames.Torque.Debug { internal static class NotUsed { } }
 namespace GarageGames.Torque.Platform { internal static class NotUsed { } }
 namespace GarageGames.Torque.RenderManager { internal static class NotUsed { } }
 namespace GarageGames.Torque.SceneGraph { internal static class NotUsed { } }
-namespace GarageGames.Torque.Serialization { internal static class NotUsed { } }
-namespace GarageGames.Torque.T2D.Physics { internal static class NotUsed { } }
-namespace GarageGames.Torque.T2D.PostFX { internal static class NotUsed { } }
-namespace GarageGames.Torque.T2D.Util { internal static class NotUsed { } }
-namespace GarageGames.Torque.X2D { internal static class NotUsed { } }
-namespace Post.ParticleFireSmoke { internal static class NotUsed { } }

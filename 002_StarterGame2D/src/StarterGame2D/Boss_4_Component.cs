@@ -9,7 +9,6 @@ using GarageGames.Torque.GameUtil;
 using GarageGames.Torque.MathUtil;
 using GarageGames.Torque.GUI;
 using Microsoft.Xna.Framework;
-using Post.ParticleFireSmoke;
 
 namespace StarterGame2D
 {

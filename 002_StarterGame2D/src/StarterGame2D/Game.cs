@@ -9,7 +9,6 @@ using GarageGames.Torque.Core.Xml;
 using GarageGames.Torque.GameUtil;
 using GarageGames.Torque.GUI;
 using GarageGames.Torque.Materials;
-using GarageGames.Torque.SFX;
 using GarageGames.Torque.Util;
 using GarageGames.Torque.T2D;
 using Microsoft.Xna.Framework;

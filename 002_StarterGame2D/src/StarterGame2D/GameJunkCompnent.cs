@@ -11,7 +11,6 @@ using Microsoft.Xna.Framework.Input;
 using GarageGames.Torque.Core;
 using GarageGames.Torque.Core.Xml;
 using GarageGames.Torque.Platform;
-using GarageGames.Torque.Serialization;
 using GarageGames.Torque.Sim;
 using GarageGames.Torque.Util;
 

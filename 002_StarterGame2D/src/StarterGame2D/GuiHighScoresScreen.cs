@@ -8,7 +8,6 @@ using GarageGames.Torque.Core;
 using GarageGames.Torque.Materials;
 using GarageGames.Torque.RenderManager;
 using GarageGames.Torque.XNA;
-using GarageGames.Torque.BSP;
 using GarageGames.Torque.Platform;
 using GarageGames.Torque.Sim;
 using GarageGames.Torque.MathUtil;

@@ -144,7 +144,7 @@ namespace StarterGame2D
                 {
                     Style = (i == Game.Instance.hs_pos) ? styleAccentMedium : styleMainMedium,
                     Position = _textPos,
-                    HorizSizing = HorizSizing.Fixed,
+                    HorizSizing = HorizSizing.Right,
                     Visible = true,
                     Folder = this,
                     Text = Game.HighScores[i].PlayerName
@@ -165,7 +165,7 @@ namespace StarterGame2D
                 {
                     Style = (i == Game.Instance.hs_pos) ? styleAccentMedium : styleMainMedium,
                     Position = _textPos + _difficultyOffset,
-                    HorizSizing = HorizSizing.Fixed,
+                    HorizSizing = HorizSizing.Right,
                     Visible = true,
                     Folder = this
                 };
@@ -188,7 +188,7 @@ namespace StarterGame2D
                 {
                     Style = (i == Game.Instance.hs_pos) ? styleAccentMedium : styleMainMedium,
                     Position = _textPos + _rankOffset,
-                    HorizSizing = HorizSizing.Fixed,
+                    HorizSizing = HorizSizing.Right,
                     Visible = true,
                     Folder = this,
                     Text = rankNames[Math.Min(9, (int)(Game.HighScores[i].Score / 500000f * 10f))]

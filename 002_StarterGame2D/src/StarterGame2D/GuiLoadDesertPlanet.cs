@@ -4,7 +4,6 @@ using GarageGames.Torque.Core;
 using GarageGames.Torque.Sim;
 using GarageGames.Torque.Util;
 using GarageGames.Torque;
-using GarageGames.Torque.Debug;
 using GarageGames.Torque.Platform;
 using GarageGames.Torque.MathUtil;
 using GarageGames.Torque.GUI;

@@ -1,4 +1,3 @@
-using GarageGames.Torque.AI;
 using GarageGames.Torque.Core;
 using GarageGames.Torque.GUI;
 using GarageGames.Torque.XNA;

@@ -79,7 +79,7 @@ namespace StarterGame2D
             {
                 Style = loadStyle,
                 Position = new Vector2(450, 216),
-                HorizSizing = HorizSizing.Fixed,
+                HorizSizing = HorizSizing.Right,
                 Visible = true,
                 Folder = this
             };
@@ -98,7 +98,7 @@ namespace StarterGame2D
             {
                 Style = styleMain,
                 Position = new Vector2(450, 266),
-                HorizSizing = HorizSizing.Fixed,
+                HorizSizing = HorizSizing.Right,
                 Visible = true,
                 Folder = this
             };
@@ -110,7 +110,7 @@ namespace StarterGame2D
             {
                 Style = styleMain,
                 Position = new Vector2(490, 306),
-                HorizSizing = HorizSizing.Fixed,
+                HorizSizing = HorizSizing.Right,
                 Visible = true,
                 Folder = this
             };
@@ -120,7 +120,7 @@ namespace StarterGame2D
             {
                 Style = styleMain,
                 Position = new Vector2(490, 346),
-                HorizSizing = HorizSizing.Fixed,
+                HorizSizing = HorizSizing.Right,
                 Visible = true,
                 Folder = this
             };
@@ -130,7 +130,7 @@ namespace StarterGame2D
             {
                 Style = styleMain,
                 Position = new Vector2(490, 386),
-                HorizSizing = HorizSizing.Fixed,
+                HorizSizing = HorizSizing.Right,
                 Visible = true,
                 Folder = this
             };
@@ -144,7 +144,7 @@ namespace StarterGame2D
             {
                 Style = styleMain,
                 Position = new Vector2(450, 426),
-                HorizSizing = HorizSizing.Fixed,
+                HorizSizing = HorizSizing.Right,
                 Visible = true,
                 Folder = this
             };

@@ -8,11 +8,7 @@ using GarageGames.Torque.XNA;
 using GarageGames.Torque.Sim;
 
 using GarageGames.Torque.Core.Xml;
-using GarageGames.Torque.Core.MMath;
 using GarageGames.Torque.Materials;
-using GarageGames.Torque.T2D.Util;
-using GarageGames.Torque.T2D.PostFX;
-using GarageGames.Torque.T2D.Physics;
 
 namespace StarterGame2D
 {

@@ -8,7 +8,6 @@ using Microsoft.Xna.Framework.Input;
 using GarageGames.Torque.Core;
 using GarageGames.Torque.Core.Xml;
 using GarageGames.Torque.MathUtil;
-using GarageGames.Torque.Serialization;
 using GarageGames.Torque.Sim;
 using GarageGames.Torque.T2D;
 using GarageGames.Torque.Util;

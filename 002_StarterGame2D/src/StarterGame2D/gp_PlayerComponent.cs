@@ -2,7 +2,6 @@
 
 using System;
 using System.Collections.Generic;
-using GarageGames.Torque.Audio;
 using GarageGames.Torque.Core;
 using GarageGames.Torque.Sim;
 using GarageGames.Torque.GUI;

@@ -2,7 +2,6 @@ using System;
 using System.Collections.Generic;
 using Microsoft.Xna.Framework;
 using GarageGames.Torque.Core;
-using GarageGames.Torque.Core.MMath;
 using GarageGames.Torque.GameUtil;
 using GarageGames.Torque.Materials;
 using GarageGames.Torque.T2D;

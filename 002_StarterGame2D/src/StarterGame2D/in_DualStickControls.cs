@@ -8,7 +8,6 @@ using Microsoft.Xna.Framework.Input;
 using GarageGames.Torque.Core;
 using GarageGames.Torque.Sim;
 using GarageGames.Torque.T2D;
-using GarageGames.Torque.X2D;
 using GarageGames.Torque.XNA;
 using GarageGames.Torque.GUI;
 using GarageGames.Torque.MathUtil;
