@@ -26,7 +26,7 @@ Public Class ucSettings
         End If
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles _
+    Private Sub btnKey_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles _
     btn1.Click, btn2.Click, btn3.Click, btn4.Click, btn5.Click, btn6.Click, btn7.Click, _
     btn8.Click, btn9.Click, btn10.Click, btn11.Click, btn12.Click, btn13.Click, btn14.Click, _
     btn15.Click, btn16.Click, btn17.Click, btn18.Click, btn19.Click, btn20.Click
