@@ -201,8 +201,8 @@ namespace GarageGames.Torque.Sim
     public class XGamePadDevice : InputDevice
     {
         /// <summary>
-        /// The pad's controls in this engine's own numbering. A = 1024 and Start = 32 are the ids the
-        /// game binds raw; the rest follow A and clash with no XNA Buttons value.
+        /// The pad's controls in this engine's own numbering (A = 1024, Start = 32); the rest follow A
+        /// and clash with no XNA Buttons value.
         /// </summary>
         public enum GamePadObjects
         {
@@ -215,7 +215,7 @@ namespace GarageGames.Torque.Sim
 
         /// <summary>
         /// The XNA Buttons value of each control. Back has none: XNA's Back (32) is this engine's
-        /// Start, which the game binds raw, and the game never binds Buttons.Back.
+        /// Start, and the game never binds Buttons.Back.
         /// </summary>
         static readonly Dictionary<GamePadObjects, Buttons> XnaButtons = new Dictionary<GamePadObjects, Buttons>
         {

@@ -58,8 +58,8 @@ namespace StarterGame2D
         }
 
         /// <summary>
-        /// Five inputs share On_Accept: gamepad codes 1024 and 32 on the player 1 controller, and
-        /// keyboard codes 65, 13 and 27, which are the ASCII values of 'A', Enter and Esc.
+        /// Five inputs share On_Accept: A and Start on the player 1 controller, and the keyboard's
+        /// A, Enter and Escape.
         /// </summary>
         private void SetupInputMap()
         {
