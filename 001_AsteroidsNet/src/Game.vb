@@ -32,6 +32,8 @@ Public Class Game
     Private _GameLevel As Integer
     Private _PlayerShips As Asteroids_Net.TypedCollections.ObjectCollections.PlayerShipCollection
     Private _PlayerShipsDead As Asteroids_Net.TypedCollections.ObjectCollections.PlayerShipCollection
+    ' Every ship in the order it was created: its index here is its score slot, also after it is out.
+    Private _PlayerShipSlots As New Asteroids_Net.TypedCollections.ObjectCollections.PlayerShipCollection
     Private _GameArea As Drawing.Size
     Private _ShipAccelerationAmount As Decimal = 1
     Private _ShipDecelerationAmount As Decimal = 1
@@ -54,7 +56,7 @@ Public Class Game
     'Public Properties
     Default Public ReadOnly Property IndexOfPlayerShip(ByVal PlayerShip As PlayerShip) As Integer
         Get
-            Return _PlayerShips.IndexOf(PlayerShip)
+            Return _PlayerShipSlots.IndexOf(PlayerShip)
         End Get
     End Property
     'Public Subs
@@ -284,6 +286,7 @@ Public Class Game
         Dim NewPlayerShip As New PlayerShip(New Point(-50, -50), New Size(30, 30), Color.Black, _GameArea, -1, Color.Yellow, 4, CInt(configurationsettings.AppSettings("NrOfShotsOnScreen")), _Drawables, _Movables, CInt(configurationsettings.AppSettings("NrOfLives")))
         NewPlayerShip.MaxVelocity = 10
         _PlayerShips.Add(NewPlayerShip)
+        _PlayerShipSlots.Add(NewPlayerShip)
         ShipStartPosition(NewPlayerShip)
         CreateSaucer(NewPlayerShip)
     End Sub

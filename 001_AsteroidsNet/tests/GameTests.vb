@@ -161,6 +161,7 @@ Public Class GameTests
                 Player.Position = OnlyRock(Game, 3, New Point(400, 300)).Position
                 Tick(Game)
             End While
+            Assert.Equal(1, Game(Ship))
         Next
         Assert.Equal(0, Ships(Game).Count)
         Assert.Equal(2, Over.Count)
