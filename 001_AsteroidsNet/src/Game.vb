@@ -194,8 +194,8 @@ Public Class Game
         End If
     End Sub
     Private Sub CrashPlayerShip(ByVal PlayerShip As PlayerShip, ByVal DamageInflictedBy As Asteroids_Net.Interfaces.iMovable)
-        ' A ship is not hurt by its own shots.
-        If Not TypeOf DamageInflictedBy Is ShootingShip.Shot OrElse DirectCast(DamageInflictedBy, ShootingShip.Shot).Owner IsNot PlayerShip Then
+        ' A ship is not hurt by its own shots, nor once it is out of the game.
+        If _PlayerShips.Contains(PlayerShip) AndAlso (Not TypeOf DamageInflictedBy Is ShootingShip.Shot OrElse DirectCast(DamageInflictedBy, ShootingShip.Shot).Owner IsNot PlayerShip) Then
             ' The erase is forced and done before Crash while the ship is still at its old place.
             PreDraw(PlayerShip, True)
             PlayerShip.Crash()

@@ -159,8 +159,11 @@ Public Class GameTests
         For Each Player As PlayerShip In Ships(Game).Cast(Of PlayerShip)().ToArray()
             While Player.Lives > 0
                 Player.Position = OnlyRock(Game, 3, New Point(400, 300)).Position
+                ' Two rocks on the last life: a ship that is out takes no second crash.
+                If Player.Lives = 1 Then Rocks(Game).Add(New Asteroid(3, Area, 0, Nothing, 1) With {.Position = Player.Position})
                 Tick(Game)
             End While
+            Assert.Equal(0, Player.Lives)
             Assert.Equal(1, Game(Ship))
         Next
         Assert.Equal(0, Ships(Game).Count)
